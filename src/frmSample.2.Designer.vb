@@ -1,0 +1,57 @@
+Partial Class frmSample
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents grdFilter As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents grdReport As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents btnApply As System.Windows.Forms.Button
+    Friend WithEvents OleDbConnection1 As System.Data.OleDb.OleDbConnection
+    Friend WithEvents lblTitle As System.Windows.Forms.Label
+    Friend WithEvents UltraPopupControlContainer1 As Infragistics.Win.Misc.UltraPopupControlContainer
+    Friend WithEvents frmSample_Fill_Panel As System.Windows.Forms.Panel
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents UltraCalcManager1 As Infragistics.Win.UltraWinCalcManager.UltraCalcManager
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents exp As Infragistics.Win.UltraWinGrid.ExcelExport.UltraGridExcelExporter
+    Friend WithEvents doc As Infragistics.Win.UltraWinGrid.DocumentExport.UltraGridDocumentExporter
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents stsbarRecords As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsbarAccRecords As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsbarProcess As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsbarUser As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stsbarDateTime As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents tbrHide As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrRemove As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrPrinterSettings As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrPrintPreview As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrRelateReports As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrSaveSettings As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrPrint As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrChart As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrMail As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrExcel As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrNotepad As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrPdf As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrExit As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrMailSettings As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrUserNote As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrFooter As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrClearFilter As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbrReportSettings As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents mnuColumnFilter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRowFilter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuGroupby As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FieldFormattersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AverageColumnsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

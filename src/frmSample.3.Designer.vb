@@ -1,0 +1,51 @@
+Partial Class frmSample
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CashDenominationsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowTotalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowGroupTotalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ChangeColumnNameToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HideGroupTotalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HideSerialNoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FreezeOptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DynamicFilter As Infragistics.Win.SupportDialogs.FilterUIProvider.UltraGridFilterUIProvider
+    Friend WithEvents LOVCustomizerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContributionPercentageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CustomFilterToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRelatedReports As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEnableFullScreen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAuthorize As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUserNote As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuContext As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuSortAsc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSortDesc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRemoveSort As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFind As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowOnlyGroupTotalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents grpDate As System.Windows.Forms.Panel
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents chkondt As System.Windows.Forms.CheckBox
+    Friend WithEvents ToDTPicker As System.Windows.Forms.DateTimePicker
+    Friend WithEvents FromDTPicker As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents CmbMonth As System.Windows.Forms.ComboBox
+    Friend WithEvents txtNumbDays As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cmbCustom As System.Windows.Forms.ComboBox
+    Friend WithEvents pnlApplyFilter As System.Windows.Forms.Panel
+    Friend WithEvents rbtnDontApply As System.Windows.Forms.RadioButton
+    Friend WithEvents rbtnApply As System.Windows.Forms.RadioButton
+    Friend WithEvents Uds As Infragistics.Win.UltraWinDataSource.UltraDataSource
+    Friend WithEvents lblTime As System.Windows.Forms.Label
+    Friend WithEvents lblTime1 As System.Windows.Forms.Label
+    Friend WithEvents UltraPrintPreviewDialog1 As Infragistics.Win.Printing.UltraPrintPreviewDialog
+    Friend WithEvents UltraPrintDocument1 As Infragistics.Win.Printing.UltraPrintDocument
+    Friend WithEvents grpQuery As System.Windows.Forms.GroupBox
+    Friend WithEvents lblQuery As System.Windows.Forms.Label
+    Friend WithEvents txtQuery As System.Windows.Forms.RichTextBox
+    Friend WithEvents ShowReportQueryToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+End Class
