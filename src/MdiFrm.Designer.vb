@@ -23,7 +23,6 @@ Partial Class MdiFrm
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MdiFrm))
-        Me.OleDbConnection1 = New System.Data.OleDb.OleDbConnection
         Me.mnuStrip = New System.Windows.Forms.MenuStrip
         Me.SuspendLayout()
         '

@@ -764,7 +764,7 @@ Public Class RepMod
                     content = Left(content, index - 1)
                     TempContents = Mid(TempContents, Len(content) + 2)
                     ColArray(i) = Mid(ColArray(i), Len(content) + 2)
-                    content = content & StrDup(ColumnWidth(i) - Len(content), " ") & Space(2)
+                    content = content & Space(ColumnWidth(i) - Len(content)) & Space(2)
                 Else
                     content = content & Space(2)
                     TempContents = Mid(TempContents, ColumnWidth(i) + 1)
@@ -774,8 +774,8 @@ Public Class RepMod
             Else
 
                 If ColumnAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(TempContents), " ") & TempContents & Space(2)
-                Else : TempStr = TempStr & TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(TempContents)) & TempContents & Space(2)
+                Else : TempStr = TempStr & TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 End If
 
                 TempContents = ""
@@ -971,7 +971,7 @@ Public Class RepMod
                     ' only because StrFormat keeps the length unchanged. The remainder starts
                     ' after the break space, so that space is dropped.
                     ColArray(i) = Mid(ColArray(i), Len(content) + 2)
-                    content = content & StrDup(ColumnWidth(i) - Len(content), " ") & Space(2)
+                    content = content & Space(ColumnWidth(i) - Len(content)) & Space(2)
                 Else
                     ' Hard cut: the full slice plus the 2-space gap, with the remainder starting
                     ' right after it.
@@ -983,8 +983,8 @@ Public Class RepMod
             Else
 
                 If ColumnAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(TempContents), " ") & TempContents & Space(2)
-                Else : TempStr = TempStr & TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(TempContents)) & TempContents & Space(2)
+                Else : TempStr = TempStr & TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 End If
 
                 TempContents = ""
@@ -1067,17 +1067,17 @@ Public Class RepMod
                 If index > 0 Then
                     TempContents = Left(TempContents, index - 1)
                     Colshead(i) = Mid(Colshead(i), Len(TempContents) + 2)
-                    TempContents = TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempContents = TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 Else
                     TempContents = TempContents & Space(2)
                     Colshead(i) = Mid(Colshead(i), ColumnWidth(i) + 1)
                 End If
                 TempStr = TempStr & TempContents
             ElseIf (Colshead(i) = "Debit") Or (Colshead(i) = "Credit") Then
-                TempStr = TempStr & StrDup(ColumnWidth(i) - Len(Colshead(i)), " ") & Colshead(i) & Space(2)
+                TempStr = TempStr & Space(ColumnWidth(i) - Len(Colshead(i))) & Colshead(i) & Space(2)
                 Colshead(i) = ""
             Else
-                TempStr = TempStr & Colshead(i) & StrDup(ColumnWidth(i) - Len(Colshead(i)), " ") & Space(2)
+                TempStr = TempStr & Colshead(i) & Space(ColumnWidth(i) - Len(Colshead(i))) & Space(2)
                 Colshead(i) = ""
             End If
 
@@ -1377,7 +1377,7 @@ Public Class RepMod
                     TempContents = Left(TempContents, index - 1)
                     Tempstr2 = Mid(Tempstr2, Len(TempContents) + 2)
                     ColArray(i) = Mid(ColArray(i), Len(TempContents) + 2)
-                    TempContents = TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempContents = TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 Else
                     TempContents = TempContents & Space(2)
                     Tempstr2 = Mid(Tempstr2, ColumnWidth(i) + 1)
@@ -1387,8 +1387,8 @@ Public Class RepMod
             Else
 
                 If ColumnAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(Tempstr2), " ") & Tempstr2 & Space(2)
-                Else : TempStr = TempStr & Tempstr2 & StrDup(ColumnWidth(i) - Len(Tempstr2), " ") & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(Tempstr2)) & Tempstr2 & Space(2)
+                Else : TempStr = TempStr & Tempstr2 & Space(ColumnWidth(i) - Len(Tempstr2)) & Space(2)
                 End If
                 Tempstr2 = ""
                 ColArray(i) = ""
@@ -1543,7 +1543,7 @@ Public Class RepMod
                     TempContents = Left(TempContents, index - 1)
                     Tempstr3 = Mid(Tempstr3, Len(TempContents) + 2)
                     ColArray(i) = Mid(ColArray(i), Len(TempContents) + 2)
-                    TempContents = TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempContents = TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 Else
                     TempContents = TempContents & Space(2)
                     Tempstr3 = Mid(Tempstr3, ColumnWidth(i) + 1)
@@ -1553,8 +1553,8 @@ Public Class RepMod
             Else
 
                 If ColumnAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(Tempstr3), " ") & Tempstr3 & Space(2)
-                Else : TempStr = TempStr & Tempstr3 & StrDup(ColumnWidth(i) - Len(Tempstr3), " ") & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(Tempstr3)) & Tempstr3 & Space(2)
+                Else : TempStr = TempStr & Tempstr3 & Space(ColumnWidth(i) - Len(Tempstr3)) & Space(2)
                 End If
                 Tempstr3 = ""
                 ColArray(i) = ""
@@ -1701,7 +1701,7 @@ Public Class RepMod
                     content = Left(content, index - 1)
                     FirstColContent = Mid(FirstColContent, Len(content) + 2)
                     ColArray(i) = Mid(ColArray(i), Len(content) + 2)
-                    content = content & StrDup(ColumnWidth(i) - Len(content), " ") & Space(2)
+                    content = content & Space(ColumnWidth(i) - Len(content)) & Space(2)
                 Else
                     content = content & Space(2)
                     FirstColContent = Mid(FirstColContent, ColumnWidth(i) + 1)
@@ -1711,8 +1711,8 @@ Public Class RepMod
             Else
 
                 If ColAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(FirstColContent), " ") & FirstColContent & Space(2)
-                Else : TempStr = TempStr & FirstColContent & StrDup(ColumnWidth(i) - Len(FirstColContent), " ") & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(FirstColContent)) & FirstColContent & Space(2)
+                Else : TempStr = TempStr & FirstColContent & Space(ColumnWidth(i) - Len(FirstColContent)) & Space(2)
                 End If
                 FirstColContent = ""
                 ColArray(i) = ""
@@ -1794,7 +1794,7 @@ Public Class RepMod
                     content = Left(content, index - 1)
                     TempContents = Mid(TempContents, Len(content) + 2)
                     ColArray(i) = Mid(ColArray(i), Len(content) + 2)
-                    content = content & StrDup(ColumnWidth(i) - Len(content), " ") & Space(2)
+                    content = content & Space(ColumnWidth(i) - Len(content)) & Space(2)
                 Else
                     content = content & Space(2)
                     TempContents = Mid(TempContents, ColumnWidth(i) + 1)
@@ -1804,9 +1804,9 @@ Public Class RepMod
             Else
 
                 If ColAlign(i) = "Right" Then
-                    TempStr = TempStr & StrDup(ColumnWidth(i) - Len(TempContents), " ") & TempContents & Space(2)
+                    TempStr = TempStr & Space(ColumnWidth(i) - Len(TempContents)) & TempContents & Space(2)
                 Else
-                    TempStr = TempStr & TempContents & StrDup(ColumnWidth(i) - Len(TempContents), " ") & Space(2)
+                    TempStr = TempStr & TempContents & Space(ColumnWidth(i) - Len(TempContents)) & Space(2)
                 End If
 
                 TempContents = ""

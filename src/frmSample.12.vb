@@ -96,14 +96,14 @@ Partial Public Class frmSample
             l = InStr(UCase(Replace((rstCustomDate.Fields("mrff_value").Value), datequalifier, "")), "AND")
             If l Then
                 If IsTime Then
-                    Me.FromDTPicker.Value = Replace(Left(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1), "'", "")
+                    Me.FromDTPicker.Value = Replace(Strings.Left(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1), "'", "")
                     ' The to-date is taken as the last l-1 characters, so both halves must be the
                     ' same length. For example, in "01/04/2023 AND 31/03/2024" the AND is at 12,
                     ' so Left and Right each take 11 characters.
-                    Me.ToDTPicker.Value = Replace(Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1), "'", "")
+                    Me.ToDTPicker.Value = Replace(Strings.Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1), "'", "")
                 Else
-                    Me.FromDTPicker.Value = Format(CDate(Left(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, ""), l - 1)), "dd/MM/yyyy")
-                    Me.ToDTPicker.Value = Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1)
+                    Me.FromDTPicker.Value = Format(CDate(Strings.Left(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, ""), l - 1)), "dd/MM/yyyy")
+                    Me.ToDTPicker.Value = Strings.Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1)
                 End If
             End If
         Else

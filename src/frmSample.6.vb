@@ -34,6 +34,7 @@ Partial Public Class frmSample
         Dim mBracketPos As Integer
         Dim mTypecode As Object
         Dim mColName As String
+        Dim strinsert As String
         Dim hPosition As Integer
         Dim mcolWidth As Object
         Dim mDataType As String

@@ -81,7 +81,7 @@ ErrHand:
         On Error GoTo ErrHand
         Dim adoSchemaTbls As New ADODB.Recordset
         adoSchemaTbls = con.OpenSchema(SchemaEnum.adSchemaTables)
-        adoSchemaTbls.Find("TABLE_NAME = '" & sTblName & "'", , SearchDirectionEnum.adSearchForward, 1)
+        adoSchemaTbls.Find("TABLE_NAME = '" & sTblName & "'", , ADODB.SearchDirectionEnum.adSearchForward, 1)
         If Not adoSchemaTbls.EOF Then
             CheckTableExistence = True
         Else

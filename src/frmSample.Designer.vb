@@ -27,7 +27,6 @@ Partial Class frmSample
         Me.UltraCalcManager1 = New Infragistics.Win.UltraWinCalcManager.UltraCalcManager(Me.components)
         Me.grdReport = New Infragistics.Win.UltraWinGrid.UltraGrid
         Me.btnApply = New System.Windows.Forms.Button
-        Me.OleDbConnection1 = New System.Data.OleDb.OleDbConnection
         Me.lblTitle = New System.Windows.Forms.Label
         Me.UltraPopupControlContainer1 = New Infragistics.Win.Misc.UltraPopupControlContainer(Me.components)
         Me.frmSample_Fill_Panel = New System.Windows.Forms.Panel
