@@ -53,7 +53,7 @@ Public Class frmDBConnections
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Dim args() As String
         args = Environment.GetCommandLineArgs()
-        MsgBox(args(1))
+        Me.Close()
     End Sub
 
 End Class

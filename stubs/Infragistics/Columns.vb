@@ -25,7 +25,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Default Public ReadOnly Property Item(ByVal key As String) As UltraGridColumn
             Get
                 Dim c As UltraGridColumn = Find(key)
-                If c Is Nothing Then Throw New ArgumentException("Key not found: " & key, "key")
+                If c Is Nothing Then Throw New ArgumentException("Key not found: " & key)
                 Return c
             End Get
         End Property
@@ -43,7 +43,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Friend Function AddColumn(ByVal key As String, ByVal dataColumn As DataColumn) As UltraGridColumn
-            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key, "key")
+            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key)
             Dim c As New UltraGridColumn(m_Band, key, dataColumn)
             List.Add(c)
             Order.Add(c)

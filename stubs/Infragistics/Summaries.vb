@@ -23,13 +23,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Default Public ReadOnly Property Item(ByVal key As String) As SummarySettings
             Get
                 Dim s As SummarySettings = Find(key)
-                If s Is Nothing Then Throw New ArgumentException("Key not found: " & key, "key")
+                If s Is Nothing Then Throw New ArgumentException("Key not found: " & key)
                 Return s
             End Get
         End Property
 
         Public Function Add(ByVal key As String, ByVal summaryType As SummaryType, ByVal sourceColumn As UltraGridColumn, ByVal summaryPosition As SummaryPosition) As SummarySettings
-            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key, "key")
+            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key)
             Dim s As New SummarySettings(m_Band, key, summaryType, sourceColumn)
             List.Add(s)
             m_Band.Changed()

@@ -733,6 +733,12 @@ Namespace Infragistics.Win.UltraWinGrid
             Invalidate()
         End Sub
 
+        ''' <summary>Focus leaving the grid (and its editor) ends edit mode, keeping the edited value.</summary>
+        Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+            ExitEdit(True)
+            MyBase.OnLeave(e)
+        End Sub
+
         Protected Overrides Sub OnLostFocus(ByVal e As EventArgs)
             MyBase.OnLostFocus(e)
             Invalidate()
@@ -767,11 +773,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private Sub ClickLine(ByVal line As GridLine, ByVal col As UltraGridColumn, ByVal e As MouseEventArgs)
             If line.Kind = GridLineKind.GroupBy Then
-                Dim g As UltraGridGroupByRow = CType(line.Row, UltraGridGroupByRow)
-                ActiveRow = g
-                g.Expanded = Not g.Expanded
-                m_Expanded(g.ExpandKey) = g.Expanded
-                MarkDirty()
+                ActiveRow = line.Row
+                If e.X <= 1 + m_SelW + CType(line.Row, UltraGridGroupByRow).Level * 16 + 16 Then ToggleGroup(CType(line.Row, UltraGridGroupByRow))
             ElseIf line.Kind = GridLineKind.Data AndAlso col IsNot Nothing Then
                 Dim cell As UltraGridCell = line.Row.CellOf(col)
                 If cell Is m_EditCell Then Return
@@ -789,6 +792,21 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
                 m_DownCell = cell
             End If
+        End Sub
+
+        ''' <summary>The [+]/[-] box or a double click opens or closes a group.</summary>
+        Private Sub ToggleGroup(ByVal g As UltraGridGroupByRow)
+            g.Expanded = Not g.Expanded
+            m_Expanded(g.ExpandKey) = g.Expanded
+            MarkDirty()
+        End Sub
+
+        Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)
+            Dim col As UltraGridColumn = Nothing, li As Integer
+            If e.Button = MouseButtons.Left AndAlso HitTest(e.Location, col, li) = HitKind.Line AndAlso m_Lines(li).Kind = GridLineKind.GroupBy Then
+                ToggleGroup(CType(m_Lines(li).Row, UltraGridGroupByRow))
+            End If
+            MyBase.OnMouseDoubleClick(e)
         End Sub
 
         ''' <summary>ClickCell is raised when a left click ends on the cell it began on.</summary>
