@@ -12,8 +12,7 @@ Public Class frmLOV
     Dim sp() As String
     Dim mLovFilter As String
     ''' <summary>
-    ''' Holds "keys!#%&amp;names" after Return and an empty string after Escape. Otherwise it keeps
-    ''' its earlier value. Example: ticking Alpha (key A1) and Beta (key B2) gives
+    ''' Holds "keys!#%&amp;names" after Return; otherwise an empty string. Example: ticking Alpha (key A1) and Beta (key B2) gives
     ''' 'A1','B2'!#%&amp;Alpha,Beta.
     ''' </summary>
     Public Property LovFilter() As String
@@ -29,6 +28,7 @@ Public Class frmLOV
     ''' returns. A DataType of "N" leaves the keys unquoted.
     ''' </summary>
     Public Sub ShowLOV(ByVal Qry As String, ByVal LovCaption As String, Optional ByVal DataType As String = "")
+        mLovFilter = ""
         Try
             Using Cn
                 Cn = New SqlClient.SqlConnection()
@@ -38,7 +38,7 @@ Public Class frmLOV
                 ds = New DataSet
                 da.Fill(ds)
                 grdLOV.DataSource = Nothing
-                If IsDBNull(ds) = True Then
+                If ds.Tables(0).Rows.Count = 0 Then
                     grdLOV.DataSource = Nothing
                     MessageBox.Show("No Records available")
                 Else

@@ -36,13 +36,12 @@ Partial Public Class frmSample
                 dsRep.EnforceConstraints = False
                 da.Fill(dsRep)
                 dvMain = dsRep.Tables(0).DefaultView()
-                ' The grid is unbound first. An empty result leaves it unbound, and the status bar
-                ' is not updated.
+                ' The grid is unbound first. An empty result leaves it unbound.
                 grdReport.DataSource = Nothing
                 If dvMain.Table.Rows.Count > 0 Then
                     grdReport.DataSource = dvMain
-                    Call SetStatusbar(dvMain.Table.Rows.Count)
                 End If
+                Call SetStatusbar(dvMain.Table.Rows.Count)
                 dsRep.EnforceConstraints = True
             End Using
         Catch ex As Exception
@@ -391,7 +390,7 @@ Appr:
                     End With
                 End While
                 ' Full-screen mode is applied only after all columns are configured.
-                fn_EnableFullScreen(m_FullScreen)
+                If m_FullScreen Then fn_EnableFullScreen(m_FullScreen)
                 Me.FormNewLoading = False
             End Using
         Catch ex As Exception

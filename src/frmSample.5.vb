@@ -60,6 +60,7 @@ Partial Public Class frmSample
                     Sp = Split(FilterQry, "!#%&")
                     iRow.Cells("SelectedTexts").Value = Sp(1)
                     iRow.Cells("SelectedIds").Value = Sp(0)
+                    FilterQry = ""
                 End If
                 Me.grdFilter.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode, False, False)
                 Me.grdFilter.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode, False, False)

@@ -58,3 +58,39 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Report 201 (report window tests): an order book of its own, with today's orders, one lookup
+-- filter (party), one total (amount in thousands, also at the bottom), one group (party) and a
+-- hidden field.
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'ORDER_BOOK') DROP TABLE ORDER_BOOK
+GO
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'PARTY') DROP TABLE PARTY
+GO
+CREATE TABLE PARTY (PARTY_CODE varchar(10) NOT NULL, PARTY_NAME varchar(50) NOT NULL)
+GO
+CREATE TABLE ORDER_BOOK (ORDER_NO int NOT NULL, PARTY_CODE varchar(10) NOT NULL, PARTY_NAME varchar(50) NOT NULL,
+    ORDER_DATE datetime NOT NULL, QTY int NOT NULL, AMOUNT decimal(12,2) NOT NULL)
+GO
+INSERT INTO PARTY VALUES ('P1', 'Asha Traders')
+INSERT INTO PARTY VALUES ('P2', 'Bharat Stores')
+INSERT INTO PARTY VALUES ('P3', 'Crown Mart')
+INSERT INTO ORDER_BOOK VALUES (1, 'P1', 'Asha Traders', CAST(getdate() AS date), 10, 12500.00)
+INSERT INTO ORDER_BOOK VALUES (2, 'P2', 'Bharat Stores', CAST(getdate() AS date), 4, 7250.00)
+INSERT INTO ORDER_BOOK VALUES (3, 'P1', 'Asha Traders', CAST(getdate() AS date), 6, 30000.00)
+INSERT INTO ORDER_BOOK VALUES (4, 'P3', 'Crown Mart', '2020-01-15', 2, 5000.00)
+INSERT INTO ORDER_BOOK VALUES (5, 'P2', 'Bharat Stores', CAST(getdate() AS date), 0, 999.00)
+GO
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (201, 'Order Book', 1, 'FROM ORDER_BOOK O', 'O.QTY > 0', 'O.ORDER_DATE', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_group, mrf_selected_field)
+    VALUES (201, 'O.PARTY_NAME', 'Party', 'Party', 'T', 1, 20, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
+    VALUES (201, 'O.ORDER_DATE', 'Order Date', 'Order Date', 'D', 2, 12, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_hide, mrf_selected_field)
+    VALUES (201, 'O.ORDER_NO', 'Order No', 'Order No', 'N', 3, 8, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (201, 'O.QTY', 'Qty', 'Qty', 'N', 4, 6, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_grouptotalall, mrf_numeric_field, mrf_num_deno, mrf_selected_field)
+    VALUES (201, 'O.AMOUNT', 'Amount', 'Amount', 'N', 5, 12, 1, 1, 2, 1000, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
+    VALUES (201, 'O.PARTY_CODE', 'Party Code', 'Party Code', 'T', 6, 1, 'PARTY_NAME', 'PARTY_CODE', 'PARTY', '', 'Party,Code,')
+GO
