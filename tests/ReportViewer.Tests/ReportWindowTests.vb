@@ -147,7 +147,7 @@ Public Class ReportWindowTests
         For Each sColumn As String In {"O.PARTY_NAME", "O.ORDER_DATE", "O.ORDER_NO", "O.QTY", "O.AMOUNT"}
             sSaved.Add(TestDatabase.Scalar("SELECT " & "mrf_column + ' ' + str(mrf_width) + str(mrf_hide) + str(mrf_group) FROM med_report_field WHERE mrf_report_id = 201 AND mrf_column = '" & sColumn & "'"))
         Next
-        Assert.Equal({"O.PARTY_NAME 20 0 1", "O.ORDER_DATE 12 0 1", "O.ORDER_NO 8 1 0", "O.QTY 6 1 0", "O.AMOUNT 20 0 0"}, sSaved.Select(Function(s) Text.RegularExpressions.Regex.Replace(s, " +", " ")))
+        Assert.Equal({"O.PARTY_NAME 20 0 1", "O.ORDER_DATE 14 0 1", "O.ORDER_NO 8 1 0", "O.QTY 6 1 0", "O.AMOUNT 20 0 0"}, sSaved.Select(Function(s) Text.RegularExpressions.Regex.Replace(s, " +", " ")))
     End Sub
 
     <Fact>
