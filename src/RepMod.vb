@@ -66,8 +66,8 @@ Public Class RepMod
 
 
     ''' <summary>
-    ''' Written by the loops of most methods in this class, including routines called from inside
-    ''' other loops. StrFormat and FormatText declare their own i instead.
+    ''' Written by the loops of most methods in this class. The row loops of the detail and group
+    ''' writers, StrFormat and FormatText declare their own i instead.
     ''' </summary>
     Dim i As Integer
     Dim GroupVal As String
@@ -154,49 +154,49 @@ Public Class RepMod
         ' Centres on column 110: a 20-character name starts at 100. The Double result is rounded
         ' to Integer with halves going to the even number.
         Tabpos = 110 - (Len(CompanyName) / 2)
-        Print(1, "cpi_12; s_init; Tab(TabPos); s_ds; CompanyName; e_ds")
+        PrintLine(1, cpi_12 & s_init, Tab(TabPos), s_ds & CompanyName & e_ds)
 
 
         Tabpos = 110 - (Len(StrFormat(CompanyAddress1)) / 2)
-        Print(1, "s_init; Tab(TabPos); s_ds; StrFormat(CompanyAddress1); e_ds")
+        PrintLine(1, s_init, Tab(TabPos), s_ds & StrFormat(CompanyAddress1) & e_ds)
         ' Counts the company name and the first address line together.
         lineNo = lineNo + 2
         If Len(StrFormat(CompanyAddress2)) > 0 Then
             Tabpos = 110 - (Len(StrFormat(CompanyAddress2)) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; StrFormat(CompanyAddress2); e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & StrFormat(CompanyAddress2) & e_ds)
             lineNo = lineNo + 1
 
         End If
 
         If Len(CompEccRange) > 0 Then
             Tabpos = 110 - (Len(CompEccRange) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; CompEccRange; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & CompEccRange & e_ds)
             lineNo = lineNo + 1
         End If
 
 
         If Len(RptTitle) > 0 Then
             Tabpos = 110 - (Len(RptTitle) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; RptTitle")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & RptTitle)
             lineNo = lineNo + 1
 
         End If
 
         If Len(SubTitle) > 0 Then
             Tabpos = 110 - (Len(SubTitle) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; SubTitle; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & SubTitle & e_ds)
             lineNo = lineNo + 1
         End If
 
         If Len(SubTitle1) > 0 Then
             Tabpos = 110 - (Len(SubTitle1) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; SubTitle1; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & SubTitle1 & e_ds)
             lineNo = lineNo + 1
         End If
 
         If Len(period) > 0 Then
             Tabpos = 110 - (Len(period) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; period; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & period & e_ds)
             lineNo = lineNo + 1
         End If
 
@@ -210,45 +210,45 @@ Public Class RepMod
         Dim Tabpos As Integer
         lineNo = 0
         Tabpos = 70 - (Len(CompanyName) / 2)
-        Print(1, "cpi_12; s_init; Tab(TabPos); s_ds; CompanyName; e_ds")
+        PrintLine(1, cpi_12 & s_init, Tab(TabPos), s_ds & CompanyName & e_ds)
         Tabpos = 70 - (Len(CompanyAddress1) / 2)
-        Print(1, "s_init; Tab(TabPos); s_ds; CompanyAddress1; e_ds")
+        PrintLine(1, s_init, Tab(TabPos), s_ds & CompanyAddress1 & e_ds)
         lineNo = lineNo + 2
         If Len(CompanyAddress2) > 0 Then
             Tabpos = 70 - (Len(CompanyAddress2) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; CompanyAddress2; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & CompanyAddress2 & e_ds)
             lineNo = lineNo + 1
         End If
         If Len(CompEccRange) > 0 Then
             Tabpos = 70 - (Len(CompEccRange) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; CompEccRange; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & CompEccRange & e_ds)
             lineNo = lineNo + 1
         End If
 
         If Len(RptTitle) > 0 Then
             Tabpos = 70 - (Len(RptTitle) / 2)
-            Print(1)
-            Print(1, "s_init; Tab(TabPos); s_ds; RptTitle")
-            Print(1)
+            PrintLine(1)
+            PrintLine(1, s_init, Tab(TabPos), s_ds & RptTitle)
+            PrintLine(1)
             lineNo = lineNo + 2
         End If
         If Len(SubTitle) > 0 Then
             Tabpos = 70 - (Len(SubTitle) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; SubTitle; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & SubTitle & e_ds)
             lineNo = lineNo + 1
         End If
 
         If Len(SubTitle1) > 0 Then
             Tabpos = 70 - (Len(SubTitle1) / 2)
-            Print(1, "s_init; Tab(TabPos); s_ds; SubTitle1; e_ds")
+            PrintLine(1, s_init, Tab(TabPos), s_ds & SubTitle1 & e_ds)
             lineNo = lineNo + 1
         End If
 
         If Len(period) > 0 Then
             Tabpos = 70 - (Len(period) / 2)
-            Print(1)
-            Print(1, "s_init; Tab(TabPos); s_ds; period; e_ds")
-            Print(1)
+            PrintLine(1)
+            PrintLine(1, s_init, Tab(TabPos), s_ds & period & e_ds)
+            PrintLine(1)
             lineNo = lineNo + 2
         End If
 
@@ -293,11 +293,11 @@ Public Class RepMod
     ''' Rule line at 15 cpi, 200 dashes after a 5-column indent; each call counts one line.
     ''' </summary>
     Public Sub Line132Col()
-        Print(1, cpi_15, TAB(5), StrDup(200, "-"))
+        PrintLine(1, cpi_15, TAB(5), StrDup(200, "-"))
         lineNo = lineNo + 1
     End Sub
     Public Sub Line80Col()
-        Print(1, cpi_15, TAB(5), StrDup(130, "-"))
+        PrintLine(1, cpi_15, TAB(5), StrDup(130, "-"))
         lineNo = lineNo + 1
     End Sub
     ''' <summary>
@@ -310,7 +310,7 @@ Public Class RepMod
         End If
         Line80Col()
         If Len(ColHeadMark) > 0 Then
-            Print(1, ColHeadMark)
+            PrintLine(1, ColHeadMark)
             lineNo = lineNo + 1
         End If
         Heading(ColHeadings)
@@ -330,7 +330,7 @@ Public Class RepMod
         RepPageHead80Col()
 
         If Len(ColHeadMark) > 0 Then
-            Print(1, ColHeadMark)
+            PrintLine(1, ColHeadMark)
             lineNo = lineNo + 1
         End If
         If Len(ColHeadings1) > 0 Then
@@ -345,7 +345,7 @@ Public Class RepMod
         RepPageHead132Col()
         Line132Col()
         If Len(ColHeadMark) > 0 Then
-            Print(1, ColHeadMark)
+            PrintLine(1, ColHeadMark)
             lineNo = lineNo + 1
         End If
         Heading(ColHeadings)
@@ -361,7 +361,7 @@ Public Class RepMod
     Public Sub PrintDetailSupp132Col(ByVal temp_rs As ADODB.Recordset)
         Dim prevVal, appendingVal As String
         Dim Tempstr2, Tempstr3 As String
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
         Dim Compval As Boolean
         Tempstr2 = 0
         Tempstr3 = 0
@@ -431,24 +431,24 @@ Public Class RepMod
                 If temp_rs(type).type = 5 Or temp_rs(type).type = 6 Or temp_rs(type).type = 14 Or _
                     temp_rs(type).type = 139 Or temp_rs(type).type = 131 Then
                     If type > 0 Then
-                        ColumnContent(type) = FormatText(IIf(IsDBNull(type), 0, temp_rs(type)), 11, 2)
+                        ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                     Else
                         If temp_rs(type).NumericScale > 0 Then
-                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type)), 11, 2)
+                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                         Else
                             ' Column 0 with no decimal scale is shown as stored, so whole-number
                             ' keys print without ".00".
-                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type))
+                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         End If
                     End If
                 ElseIf temp_rs(type).type = 7 Or temp_rs(type).type = 133 Or _
                     temp_rs(type).type = 134 Or temp_rs(type).type = 135 Then
-                    If Not IsDBNull(temp_rs(type)) Then
+                    If Not IsDBNull(temp_rs(type).Value) Then
                         ColumnContent(type) = FormatDate(CDate(temp_rs(type).Value))
                     Else
                         ColumnContent(type) = temp_rs(type).Value & ""
                     End If
-                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), "", temp_rs(type)) & ""
+                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), "", temp_rs(type)) & ""
                 End If
                 ' On repeat rows the first ColSupress columns are blanked, so with ColSupress 2 a
                 ' repeated row shows columns 0 and 1 empty.
@@ -514,7 +514,7 @@ Public Class RepMod
         Dim Tempstr2, Tempstr3 As String
         Tempstr2 = 0
         Tempstr3 = 0
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
 
         Dim OrgHead1 As String
         Dim Type As Integer
@@ -560,22 +560,22 @@ Public Class RepMod
                 If temp_rs(type).type = 5 Or temp_rs(type).type = 6 Or temp_rs(type).type = 14 Or _
                     temp_rs(type).type = 139 Or temp_rs(type).type = 131 Then
                     If type > 0 Then
-                        ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type)), 11, 2)
+                        ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                     Else
                         If temp_rs(type).NumericScale > 0 Then
-                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type)), 11, 2)
+                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                         Else
-                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type))
+                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         End If
                     End If
                 ElseIf temp_rs(type).type = 7 Or temp_rs(type).type = 133 Or _
                     temp_rs(type).type = 134 Or temp_rs(type).type = 135 Then
-                    If Not IsDBNull(temp_rs(type)) Then
+                    If Not IsDBNull(temp_rs(type).Value) Then
                         ColumnContent(type) = FormatDate(CDate(temp_rs(type).Value))
                     Else
                         ColumnContent(type) = temp_rs(type).Value & ""
                     End If
-                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), "", temp_rs(type)) & ""
+                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), "", temp_rs(type)) & ""
                 End If
 
                 If type > 0 Then
@@ -589,7 +589,7 @@ Public Class RepMod
                     If temp_rs(type).Name = PagetotCol(tabcnt) Then
                         ' These writers add the raw field value, with null as 0, not the formatted
                         ' text.
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type))
+                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
 
@@ -603,7 +603,7 @@ Public Class RepMod
                 End If
                 For tabcnt1 = 0 To TotGrncols - 1
                     If temp_rs(type).Name = GrandTotcol(tabcnt1) Then
-                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type))
+                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         GrandTotPos(tabcnt1) = Tempstr3
                     End If
 
@@ -620,7 +620,7 @@ Public Class RepMod
     Public Sub PrintDetailSupp80Col(ByVal temp_rs As ADODB.Recordset)
         Dim prevVal As String
         Dim Tempstr2, Tempstr3 As String
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
         Dim Compval As Boolean
         Tempstr2 = 0
         Tempstr3 = 0
@@ -653,6 +653,7 @@ Public Class RepMod
                 GroupVal = temp_rs(0).Value
                 prevVal = temp_rs(0).Value
                 SNo = 1
+                tempstr4 = 1
             ElseIf prevVal = temp_rs(0).Value Then
                 GroupVal = ""
                 If Len(SNo) > 0 Then
@@ -671,22 +672,22 @@ Public Class RepMod
                 If temp_rs(type).type = 5 Or temp_rs(type).type = 6 Or temp_rs(type).type = 14 Or _
                     temp_rs(type).type = 139 Or temp_rs(type).type = 131 Then
                     If type > 0 Then
-                        ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type)), 11, 2)
+                        ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                     Else
                         If temp_rs(type).NumericScale > 0 Then
-                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type)), 11, 2)
+                            ColumnContent(type) = FormatText(IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type)), 11, 2)
                         Else
-                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), 0, temp_rs(type))
+                            ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         End If
                     End If
                 ElseIf temp_rs(type).type = 7 Or temp_rs(type).type = 133 Or _
                     temp_rs(type).type = 134 Or temp_rs(type).type = 135 Then
-                    If Not IsDBNull(temp_rs(type)) Then
+                    If Not IsDBNull(temp_rs(type).Value) Then
                         ColumnContent(type) = FormatDate(CDate(temp_rs(type).Value))
                     Else
                         ColumnContent(type) = temp_rs(type).Value & ""
                     End If
-                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type)), "", temp_rs(type)) & ""
+                Else : ColumnContent(type) = IIf(IsDBNull(temp_rs(type).Value), "", temp_rs(type)) & ""
                 End If
                 If Compval = True Then
                     If type <= ColSupress - 1 Then
@@ -698,7 +699,7 @@ Public Class RepMod
                 If type > 0 Then
                     Tempstr2 = CInt(Tempstr2) + CInt(ColumnWidth(type - 1)) + 2
                 Else
-                    Tempstr2 = 12
+                    Tempstr2 = IIf(SNoSuppFlag, 4, 12)
                 End If
 
                 For tabcnt = 0 To Totpgcols - 1
@@ -716,7 +717,7 @@ Public Class RepMod
                 If type > 0 Then
                     Tempstr3 = CInt(Tempstr3) + CInt(ColumnWidth(type - 1)) + 2
                 Else
-                    Tempstr3 = 12
+                    Tempstr3 = IIf(SNoSuppFlag, 4, 12)
                 End If
 
                 For tabcnt1 = 0 To TotGrncols - 1
@@ -741,6 +742,7 @@ Public Class RepMod
         If SNoSuppFlag = False Then
             If HasMoreContent = True Then
                 TempStr = Space(12)
+            Else : TempStr = Space(4) & SNo & StrDup(6 - Len(SNo), " ") & Space(2)
             End If
         Else : TempStr = Space(4)
         End If
@@ -814,11 +816,11 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader80Col()
             End If
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             PrintdetailContent80Col(ColArray, RepTitle, RepHeading)
         Else
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Exit Sub
         End If
@@ -829,7 +831,7 @@ Public Class RepMod
         Dim Tempstr2, Tempstr3 As String
         Tempstr2 = 0
         Tempstr3 = 0
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
 
         Dim OrgHead1 As String
         Dim Type As Integer
@@ -871,21 +873,21 @@ Public Class RepMod
             For Type = 0 To Ncols - 1
                 If temp_rs(Type).type = 5 Or temp_rs(Type).type = 6 Or temp_rs(Type).type = 14 Or temp_rs(Type).type = 139 Or temp_rs(Type).type = 131 Then
                     If Type > 0 Then
-                        ColumnContent(Type) = FormatText(IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type)), 11, 2)
+                        ColumnContent(Type) = FormatText(IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type)), 11, 2)
                     Else
                         If temp_rs(Type).NumericScale > 0 Then
-                            ColumnContent(Type) = FormatText(IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type)), 11, 2)
+                            ColumnContent(Type) = FormatText(IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type)), 11, 2)
                         Else
-                            ColumnContent(Type) = IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                            ColumnContent(Type) = IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         End If
                     End If
                 ElseIf temp_rs(Type).type = 7 Or temp_rs(Type).type = 133 Or temp_rs(Type).type = 134 Or temp_rs(Type).type = 135 Then
-                    If Not IsDBNull(temp_rs(Type)) Then
+                    If Not IsDBNull(temp_rs(Type).Value) Then
                         ColumnContent(Type) = FormatDate(CDate(temp_rs(Type).Value))
                     Else
                         ColumnContent(Type) = temp_rs(Type).Value & ""
                     End If
-                Else : ColumnContent(Type) = IIf(IsDBNull(temp_rs(Type)), "", temp_rs(Type))
+                Else : ColumnContent(Type) = IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type))
                 End If
 
 
@@ -898,7 +900,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
 
@@ -911,7 +913,7 @@ Public Class RepMod
                 End If
                 For tabcnt1 = 0 To TotGrncols - 1
                     If temp_rs(Type).Name = GrandTotcol(tabcnt1) Then
-                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         GrandTotPos(tabcnt1) = Tempstr3
                     End If
 
@@ -1024,13 +1026,13 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader132Col()
             End If
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             ' Recurses once per extra wrapped line with the shortened ColArray. HasMoreContent is
             ' True by then, so the recursive call opens with a blank serial slot.
             PrintdetailContent132Col(ColArray, RepTitle, RepHeading)
         Else
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 2
             Exit Sub
         End If
@@ -1091,11 +1093,11 @@ Public Class RepMod
         Next i
 
         If HasMoreContent = True Then
-            Print(1, TempStr)
+            PrintLine(1, TempStr)
             lineNo = lineNo + 1
             PrintHeadingContent(Colshead)
         Else
-            Print(1, TempStr)
+            PrintLine(1, TempStr)
             lineNo = lineNo + 2
             Exit Sub
         End If
@@ -1110,20 +1112,20 @@ Public Class RepMod
     Public Sub ReportFooter132Col()
         i = lineNo
         Do While i <= 58
-            Print(1, "Tab(0); """)
+            PrintLine(1, Tab(0), "")
             lineNo = lineNo + 1
             i = i + 1
         Loop
-        Print(1, "Tab(10); ""Report run on :"" & Date; Tab(110); ""Page No : "" & pageNo & """)
+        PrintLine(1, Tab(10), "Report run on :" & Today, Tab(110), "Page No : " & pageNo & "")
     End Sub
     Public Sub ReportFooter80Col()
         i = lineNo
         Do While i <= 58
-            Print(1, "Tab(0); """)
+            PrintLine(1, Tab(0), "")
             lineNo = lineNo + 1
             i = i + 1
         Loop
-        Print(1, "Tab(10); ""Report run on :"" & Date; Tab(70); ""Page No : "" & pageNo & """)
+        PrintLine(1, Tab(10), "Report run on :" & Today, Tab(70), "Page No : " & pageNo & "")
     End Sub
     ''' <summary>
     ''' Splits TotPagewise and TotGrand, each a list of ";"-separated field names, into PagetotCol
@@ -1196,11 +1198,11 @@ Public Class RepMod
         Dim Tempstr1 As String = ""
         If Totpgcols > 0 Then
             Line132Col()
-            Print(1, "Tab(5); ""Page Total :"";")
+            Print(1, Tab(5), "Page Total :")
             For i = 0 To Totpgcols - 1
                 value = FormatText(PageTotVal(i), 12, 2)
 
-                Print(1, "Tab(PageTotPos(i) + 1); strdup(13 - Len(value), "" "") & value & Space(2);")
+                Print(1, Tab(PageTotPos(i) + 1), strdup(13 - Len(value), " ") & value & Space(2))
                 ' Cleared after printing, so each page total covers only that page's rows; grand
                 ' totals are not reset here.
                 PageTotVal(i) = 0
@@ -1215,11 +1217,11 @@ Public Class RepMod
         Dim Tempstr1 As String = ""
         If Totpgcols > 0 Then
             Line80Col()
-            Print(1, "Tab(5); ""Page Total :"";")
+            Print(1, Tab(5), "Page Total :")
             For i = 0 To Totpgcols - 1
                 value = FormatText(PageTotVal(i), 12, 2)
 
-                Print(1, "Tab(PageTotPos(i) + 1); strdup(13 - Len(value), "" "") & value & Space(2);")
+                Print(1, Tab(PageTotPos(i) + 1), strdup(13 - Len(value), " ") & value & Space(2))
                 PageTotVal(i) = 0
 
             Next i
@@ -1233,12 +1235,12 @@ Public Class RepMod
         Line132Col()
         If TotGrncols > 0 Then
 
-            Print(1, "Tab(5); ""Grand Total :"";")
+            Print(1, Tab(5), "Grand Total :")
 
         End If
         For i = 0 To TotGrncols - 1
             value = FormatText(GrandTotVal(i), 12, 2)
-            Print(1, "Tab(GrandTotPos(i) + 1); strdup(13 - Len(value), "" "") & value & Space(2);")
+            Print(1, Tab(GrandTotPos(i) + 1), strdup(13 - Len(value), " ") & value & Space(2))
         Next i
         Line132Col()
     End Sub
@@ -1247,13 +1249,13 @@ Public Class RepMod
         Dim Tempstr1 As String = ""
         Line80Col()
         If TotGrncols > 0 Then
-            Print(1, "Tab(5); ""Grand Total :"";")
+            Print(1, Tab(5), "Grand Total :")
         End If
         For i = 0 To TotGrncols - 1
             value = FormatText(GrandTotVal(i), 12, 2)
             If ReportName = "daybook" Then
-                Print(1, "Tab(GrandTotPos(i) + 1); strdup(18 - Len(value), "" "") & value & Space(2);")
-            Else : Print(1, "Tab(GrandTotPos(i) + 1); strdup(13 - Len(value), "" "") & value & Space(2);")
+                Print(1, Tab(GrandTotPos(i) + 1), strdup(18 - Len(value), " ") & value & Space(2))
+            Else : Print(1, Tab(GrandTotPos(i) + 1), strdup(13 - Len(value), " ") & value & Space(2))
             End If
 
         Next i
@@ -1265,9 +1267,9 @@ Public Class RepMod
     ''' slot stays 12 characters wide.
     ''' </summary>
     Public Sub PrintGroup80Col(ByVal temp_rs As ADODB.Recordset)
-        Dim adBigInt, adCurrency, adDecimal, adDouble, adInteger, adNumeric, adSmallInt, adTinyInt, adVarNumeric As Object
+        Const adBigInt = 20, adCurrency = 6, adDecimal = 14, adDouble = 5, adInteger = 3, adNumeric = 131, adSmallInt = 2, adTinyInt = 16, adVarNumeric = 139
         Dim Tempstr2, Tempstr3 As String
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
         Dim OrgHead1 As String
         Dim Type As Integer
         Dim HeadText As String
@@ -1316,7 +1318,7 @@ Public Class RepMod
                         ColumnContent(Type) = IIf((Type > 0), FormatText(temp_rs(Type), 11, 2), GroupVal)
                     End If
                 Else
-                    ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type)), "", temp_rs(Type)), GroupVal)
+                    ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)
                 End If
 
 
@@ -1326,7 +1328,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
                 Next tabcnt ' Page Total Variable Initialiser
@@ -1336,7 +1338,7 @@ Public Class RepMod
                 End If
                 For tabcnt1 = 0 To TotGrncols - 1
                     If temp_rs(Type).Name = GrandTotcol(tabcnt1) Then
-                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         GrandTotPos(tabcnt1) = Tempstr3
                     End If
 
@@ -1413,12 +1415,12 @@ Public Class RepMod
             ReportHeader80Col()
         End If
         If HasMoreContent = True Then
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Tempstr1 = SNo
             PrintdetailContent80Col(ColArray, RepTitle, RepHeading)
         Else
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Tempstr1 = SNo
             Exit Sub
@@ -1426,9 +1428,9 @@ Public Class RepMod
 
     End Sub
     Public Sub PrintGroup132Col(ByVal temp_rs As ADODB.Recordset)
-        Dim adBigInt, adCurrency, adDecimal, adDouble, adInteger, adNumeric, adSmallInt, adTinyInt, adVarNumeric As Object
+        Const adBigInt = 20, adCurrency = 6, adDecimal = 14, adDouble = 5, adInteger = 3, adNumeric = 131, adSmallInt = 2, adTinyInt = 16, adVarNumeric = 139
         Dim Tempstr2, Tempstr3 As String
-        Dim tabcnt, tabcnt1 As Integer
+        Dim tabcnt, tabcnt1, i As Integer
         Dim OrgHead1 As String
         Dim Type As Integer
         Dim HeadText As String
@@ -1453,8 +1455,8 @@ Public Class RepMod
         Dim prevVal As String
         Dim Tempstr4 As String
         For i = 1 To temp_rs.RecordCount
-            Tempstr2 = 12
-            Tempstr3 = 12
+            Tempstr2 = IIf(SNoSuppFlag, 4, 12)
+            Tempstr3 = IIf(SNoSuppFlag, 4, 12)
 
             If i = 1 Then
                 GroupVal = temp_rs(0)
@@ -1478,7 +1480,7 @@ Public Class RepMod
                         ColumnContent(Type) = IIf((Type > 0), FormatText(temp_rs(Type), 11, 2), GroupVal)
                     End If
                 Else
-                    ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type)), "", temp_rs(Type)), GroupVal)
+                    ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)
                 End If
 
 
@@ -1488,7 +1490,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
                 Next tabcnt ' Page Total Variable Initialiser
@@ -1498,7 +1500,7 @@ Public Class RepMod
                 End If
                 For tabcnt1 = 0 To TotGrncols - 1
                     If temp_rs(Type).Name = GrandTotcol(tabcnt1) Then
-                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type)), 0, temp_rs(Type))
+                        GrandTotVal(tabcnt1) = GrandTotVal(tabcnt1) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         GrandTotPos(tabcnt1) = Tempstr3
                     End If
 
@@ -1579,12 +1581,12 @@ Public Class RepMod
             ReportHeader132Col()
         End If
         If HasMoreContent = True Then
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Tempstr1 = SNo
             PrintdetailContent132Col(ColArray, RepTitle, RepHeading)
         Else
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Tempstr1 = SNo
             Exit Sub
@@ -1748,18 +1750,18 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader132Col()
             End If
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             PrintContent132Col(ColArray, ColAlign, RepTitle, RepHeading)
         Else
 
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             If SplitColContent <> "" Then
-                Print(1, "cpi_15; Space(4) & strdup(ColumnWidth(0), "" "") & Space(2) & SplitColContent")
+                PrintLine(1, cpi_15 & Space(4) & Space(ColumnWidth(0)) & Space(2) & SplitColContent)
                 lineNo = lineNo + 1
             End If
-            Print(1)
+            PrintLine(1)
             lineNo = lineNo + 1
 
             Exit Sub
@@ -1842,13 +1844,13 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader80Col()
             End If
-            Print(1, "cpi_15; tempstr")
+            PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 2
             PrintContent80Col(ColArray, ColAlign, RepTitle, RepHeading)
         Else
 
-            Print(1, "cpi_15; tempstr")
-            Print(1)
+            PrintLine(1, cpi_15 & tempstr)
+            PrintLine(1)
             lineNo = lineNo + 2
 
             Exit Sub
@@ -1903,7 +1905,7 @@ Public Class RepMod
     Public Sub ReportSubHeader132Col()
         RepPageHead132Col()
         If Len(ColHeadMark) > 0 Then
-            Print(1, ColHeadMark)
+            PrintLine(1, ColHeadMark)
             lineNo = lineNo + 1
         End If
         Heading(ColHeadings)
@@ -1917,7 +1919,7 @@ Public Class RepMod
     End Sub
 
     Public Sub SkipLine()
-        Print(1, Space(10))
+        PrintLine(1, Space(10))
         lineNo = lineNo + 1
 
     End Sub
@@ -1929,8 +1931,8 @@ Public Class RepMod
         Dim nTab As Integer
         nTab = Math.Round((130 - Len(sStr)) / 2) 'center align title
         nTab = nTab + 4
-        Print(1, Space(nTab) & sStr)
-        Print(1, Space(4) & fnrepeat(130))
+        PrintLine(1, Space(nTab) & sStr)
+        PrintLine(1, Space(4) & fnrepeat(130))
         lineNo = lineNo + 2
 
     End Sub

@@ -244,11 +244,11 @@ ErrHand:
         FromDTPicker.Format = DateTimePickerFormat.Custom
         ' Dates are displayed day-first regardless of the system locale.
         FromDTPicker.CustomFormat = "dd/MM/yyyy"
-        FromDTPicker.MaxDate = "12/31/9998"
+        FromDTPicker.MaxDate = #12/31/9998#
         FromDTPicker.Value = Today()
         ToDTPicker.Format = DateTimePickerFormat.Custom
         ToDTPicker.CustomFormat = "dd/MM/yyyy"
-        ToDTPicker.MaxDate = "12/31/9998"
+        ToDTPicker.MaxDate = #12/31/9998#
         ToDTPicker.Value = Today()
         LoadMonthCombo()
     End Sub

@@ -13,7 +13,7 @@ Partial Public Class frmSample
         Dim objFile
 
 
-        objFile = New Object
+        objFile = My.Computer.FileSystem
 
         Dim SkipSql As String
         ' Any connection string containing "sql" in any case takes the two-argument ISNULL form.

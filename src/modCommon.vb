@@ -45,7 +45,7 @@ ErrorHandler:
 
         Do While Not FldData.EOF
             For NoFld = 0 To FldData.Fields.Count - 1
-                If FldData.Fields(NoFld).Value = True Then
+                If FldData.Fields(NoFld).Value <> 0 Then
                     GetFieldFilter = True
                     Exit Function
                 End If

@@ -58,3 +58,13 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- TextReportTests: report 1001 with a skip space, a quick date flag and a repeated default title.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc, mrb_Skip_space)
+    VALUES (1001, 'Sales Text', 1, 'FROM SALES S', '', 0, 0, 0, 2)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1001, 'S.ITEM_NAME', 'Item', 'Name', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1001, 'S.AMOUNT', 'Amount', 'Name', 'N', 2, 12, 1)
+INSERT INTO med_report_field_filter (mrff_report_id, mrff_column, mrff_today, mrff_yesterday, mrff_thisweek, mrff_lastweek, mrff_thismonth, mrff_lastmonth, mrff_thisyear)
+    VALUES (1001, 'S.ITEM_NAME', 0, 0, 0, 0, 1, 0, 0)
+GO
