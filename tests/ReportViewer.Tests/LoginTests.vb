@@ -68,6 +68,15 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub ExitMenu_EndsTheProgram()
+        Dim oInfo As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExitProbe.exe") & """") With {.UseShellExecute = False}
+        Using oProbe As Process = Process.Start(oInfo)
+            Assert.True(oProbe.WaitForExit(60000))
+            Assert.Equal(0, oProbe.ExitCode)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExitOnTheLoginForm_ClosesIt()
         Dim frm As frmDBConnections = LoginForm(DatabaseName)
         frm.btnCancel.PerformClick()
