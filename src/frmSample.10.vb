@@ -70,7 +70,7 @@ Partial Public Class frmSample
                     rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "dd/mmm/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "dd/mmm/yyyy") & datequalifier
                 Else
                     'if user working with sql
-                    rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "YYYY-MMM-DD") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "YYYY-MMM-DD") & datequalifier
+                    rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "yyyy-MMM-dd") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "yyyy-MMM-dd") & datequalifier
                 End If
             End If
 
@@ -123,7 +123,7 @@ Partial Public Class frmSample
                     Str = datequalifier & tempFrom & Format(CDate(FromDate), "dd/mmm/yyyy") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "dd/mmm/yyyy") & tempFrom & datequalifier
                 Else
                     'If Sql/Access 
-                    Str = datequalifier & tempFrom & Format(CDate(FromDate), "YYYY-MMM-DD") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "YYYY-MMM-DD") & tempFrom & datequalifier
+                    Str = datequalifier & tempFrom & Format(CDate(FromDate), "yyyy-MMM-dd") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "yyyy-MMM-dd") & tempFrom & datequalifier
                 End If
             End If
 

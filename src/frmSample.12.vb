@@ -102,7 +102,7 @@ Partial Public Class frmSample
                     ' so Left and Right each take 11 characters.
                     Me.ToDTPicker.Value = Replace(Strings.Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1), "'", "")
                 Else
-                    Me.FromDTPicker.Value = Format(CDate(Strings.Left(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, ""), l - 1)), "dd/MM/yyyy")
+                    Me.FromDTPicker.Value = CDate(Strings.Left(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, ""), l - 1))
                     Me.ToDTPicker.Value = Strings.Right(UCase(Replace(rstCustomDate.Fields("mrff_value").Value, datequalifier, "")), l - 1)
                 End If
             End If
@@ -165,23 +165,24 @@ Partial Public Class frmSample
 
     '    'CHANGE THE FROM AND TO DATE WHEN MONTH WILL BE CHANGE
     Private Sub CmbMonth_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmbMonth.SelectedIndexChanged
-        Dim sYear As Integer
+        Dim sYear As Integer, sMonth = CmbMonth.Text
 
         ' Custom Date leaves the pickers as they are for manual entry.
         If CmbMonth.SelectedIndex = 0 Or LCase(CmbMonth.SelectedText) = "custom date" Then Exit Sub
 
-        ' Indexes 1-3 (January to March) fall in next calendar year, so the year runs April to
-        ' March. For example, picking FEBRUARY in 2024 gives 01/02/2025 to 28/02/2025.
+        ' Indexes 1-3 (January to March) fall in the calendar year after the April that began the
+        ' current financial year, so the year runs April to March. For example, picking FEBRUARY in
+        ' May 2024 or in March 2025 gives 01/02/2025 to 28/02/2025.
         If CmbMonth.SelectedIndex < 4 Then
-            sYear = Today.Year + 1
+            sYear = Today.AddMonths(-3).Year + 1
         Else
-            sYear = Today.Year
+            sYear = Today.AddMonths(-3).Year
         End If
 
         ' Choosing a month puts the preset combo back on its first item.
         cmbCustom.SelectedIndex = 0
 
-        FromDTPicker.Value = CDate(sYear & "/" & CmbMonth.Text & "/01")
+        FromDTPicker.Value = CDate(sYear & "/" & sMonth & "/01")
         ' The last day is the first of the next month minus one day, which handles 28, 29, 30 and
         ' 31 day months.
         ToDTPicker.Value = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, FromDTPicker.Value))

@@ -617,7 +617,7 @@ Partial Public Class frmSample
 
     Private Sub frmSample_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
-        Select Case e.KeyValue
+        Select Case e.KeyCode
             Case Keys.Escape
                 If grpQuery.Visible Then
                     grpQuery.Visible = False

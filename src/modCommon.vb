@@ -11,7 +11,7 @@ Module modCommon
 
     ''' <summary>
     ''' Days in month d of year Y; d = 0 also gives 31, and any other value outside 1-12 gives 0.
-    ''' Any Y divisible by 4 counts as leap: NDays(2, 2024) is 29, NDays(2, 2023) is 28.
+    ''' Leap years are the Gregorian ones: NDays(2, 2024) is 29, NDays(2, 2100) is 28.
     ''' </summary>
     Public Function NDays(ByVal d As Integer, ByVal Y As Integer) As Integer
         On Error GoTo ErrorHandler:
@@ -19,9 +19,9 @@ Module modCommon
             NDays = 31
         ElseIf d = 4 Or d = 6 Or d = 9 Or d = 11 Then
             NDays = 30
-        ElseIf d = 2 And Y Mod 4 = 0 Then
+        ElseIf d = 2 And Date.IsLeapYear(Y) Then
             NDays = 29
-        ElseIf d = 2 And Y Mod 4 <> 0 Then
+        ElseIf d = 2 Then
             NDays = 28
         ElseIf d = 0 Then
             NDays = 31

@@ -58,3 +58,15 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Date range (reports 5xx): SALES by date; 502 also has a time filter, so "Only Date" can be used.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, Mrb_time_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (501, 'Sales by Date', 0, 'FROM SALES S', '', 'S.SALE_DATE', 0, 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, Mrb_time_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (502, 'Sales by Time', 0, 'FROM SALES S', '', 'S.SALE_DATE', 1, 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
+    VALUES (501, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_selected_field)
+    VALUES (501, 'S.SALE_DATE', 'Sale Date', 'Sale Date', 'D', 2, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
+    VALUES (502, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
+GO
