@@ -421,7 +421,7 @@ Partial Public Class frmSample
                 FromDTPicker.Value = (DateSerial(Year(Today), Month(Today), Today.Day - 1))
                 ToDTPicker.Value = (DateSerial(Year(Today), Month(Today), Today.Day - 1))
             Case 2
-                ' Weekday from Monday counts Sunday as 7. On a Wednesday p is 3, so From is today minus 2
+                ' Weeks start on Monday, so Sunday is 7. On a Wednesday p is 3, so From is today minus 2
                 ' (Monday) and To is today plus 4 (Sunday).
                 Dim p = Weekday(Today, FirstDayOfWeek.Monday)
                 FromDTPicker.Value = DateAdd(DateInterval.Day, (-(p - 1)), Today)
