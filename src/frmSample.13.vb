@@ -37,16 +37,6 @@ Partial Public Class frmSample
                 'go to next sortedChild Row
                 currentRow = currentRow.GetSibling(Infragistics.Win.UltraWinGrid.SiblingRow.Next)
 
-                If currentRow.IsGroupByRow = False Then
-                    Exit While
-                End If
-
-                If (currentRow.Index + 1 <= grdReport.Rows.Count - 1) Then
-                    currentRow = grdReport.Rows(currentRow.Index + 1)
-                Else
-                    currentRow = grdReport.GetRow(Infragistics.Win.UltraWinGrid.ChildRow.First)
-                End If
-
                 If MatchText(currentRow) = True Then
                     grdReport.ActiveRow = currentRow
                     If (Not iCol Is Nothing) Then

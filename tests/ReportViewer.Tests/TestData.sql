@@ -58,3 +58,11 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Report 1101: the sales rows as they are, for sort, find and window switching.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (1101, 'Sales List', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1101, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1101, 'S.QTY', 'Qty', 'Qty', 'N', 2, 10, 1)
+GO

@@ -26,6 +26,25 @@ Public Module TestDatabase
         Assert.True(ConnectDB())
     End Sub
 
+    ''' <summary>
+    ''' Opens a report in the main window the way its menu item does (MdiFrm.OnMenuClick with the
+    ''' report id as the item's tag) and returns the new report window.
+    ''' </summary>
+    Public Function OpenReport(ByVal iReportId As Integer) As frmSample
+        Dim oMdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
+        If Not oMdi.Visible Then oMdi.Show()
+        oMdi.OnMenuClick(New ToolStripMenuItem With {.Tag = CStr(iReportId)}, EventArgs.Empty)
+        Application.DoEvents()
+        Return oMdi.MdiChildren.Last()
+    End Function
+
+    ''' <summary>Closes every open form, so the next test starts with none.</summary>
+    Public Sub CloseForms()
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            oForm.Dispose()
+        Next
+    End Sub
+
     ''' <summary>First column of the first row of a query on the test database.</summary>
     Public Function Scalar(ByVal sSql As String) As Object
         Using oCon As New SqlClient.SqlConnection(ConStr)
