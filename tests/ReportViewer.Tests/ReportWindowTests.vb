@@ -3,7 +3,7 @@ Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' The report window (frmSample) on report 201 of TestData.sql, whose orders are dated today: opening
-''' it from a menu item, picking filter values through frmLOV, Apply, Ctrl+F5, closing it, and the
+''' it as its menu item does, picking filter values through frmLOV, Apply, Ctrl+F5, closing it, and the
 ''' rules of the report query (txtQuery shows it).
 ''' </summary>
 Public Class ReportWindowTests
@@ -14,17 +14,8 @@ Public Class ReportWindowTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
+        CloseForms()
     End Sub
-
-    Private Shared Function OpenReport(ByVal iReportId As Integer) As frmSample
-        Dim oMdi As New MdiFrm
-        oMdi.Show()
-        oMdi.OnMenuClick(New ToolStripMenuItem("Report") With {.Tag = CStr(iReportId)}, EventArgs.Empty)
-        Return Assert.IsType(Of frmSample)(Assert.Single(oMdi.MdiChildren))
-    End Function
 
     ''' <summary>A key as the control gets it (a form with KeyPreview gets its children's keys first).</summary>
     Private Shared Sub Press(ByVal oControl As Control, ByVal eKey As Keys)
