@@ -94,8 +94,8 @@ Partial Public Class frmSample
                         ' With one matching column, the target is the link section holding the
                         ' row's value in quotes. Mid starts there so ps(0) is that section. If no
                         ' section has the value, nothing opens.
-                        If InStr(Temp, """" & .TextMatrix(curRow, plst(fndCnt)) & """") Then
-                            Temp = Mid(Temp, InStr(Temp, .TextMatrix(curRow, plst(fndCnt))))
+                        If InStr(Temp, """" & grdReport.ActiveRow.Cells(plst(fndCnt) - 1).Text & """") Then
+                            Temp = Mid(Temp, InStr(Temp, grdReport.ActiveRow.Cells(plst(fndCnt) - 1).Text))
                             ps = Split(Temp, "#")
                         Else
                             Exit Sub
@@ -129,10 +129,10 @@ Partial Public Class frmSample
                         End If
                     Else
                         ' Multi column parameter
-                        strLink = "$(" & r(0) & ")==""""" & .TextMatrix(curRow, plst(0))
+                        strLink = "$(" & r(0) & ")==""""" & grdReport.ActiveRow.Cells(plst(0) - 1).Text
 
                         For i = 1 To fndCnt
-                            strLink = strLink & """""&$(" & r(i) & ")==""""" & .TextMatrix(curRow, plst(i))
+                            strLink = strLink & """""&$(" & r(i) & ")==""""" & grdReport.ActiveRow.Cells(plst(i) - 1).Text
                         Next i
 
                         If InStr(Temp, strLink) Then
@@ -286,7 +286,6 @@ Partial Public Class frmSample
         End With
         Exit Sub
 Err_Handler:
-        Resume
         ErrorHandler("OCX", "ReportDrillDown")
     End Sub
 #End Region

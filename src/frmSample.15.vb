@@ -64,7 +64,7 @@ Partial Public Class frmSample
             varFilterParam = Split(FilterGridData, "@$^*")
             For i = 0 To UBound(varFilterParam)
                 varFilterParamSub = Split(varFilterParam(i), "!#%&")
-                If InStr(varFilterParamSub(6), ReportDate) <> 0 Then
+                If UBound(varFilterParamSub) > 5 AndAlso InStr(varFilterParamSub(6), ReportDate) <> 0 Then
                     FromDate = Format(varFilterParamSub(4) & "", RtDtFormt)
                     ToDate = Format(varFilterParamSub(5) & "", RtDtFormt)
                 End If
@@ -79,8 +79,8 @@ Partial Public Class frmSample
             End If
             ' For example, in February Yr is last year, giving 1 April of last year to 31 March of
             ' this year, both formatted with RtDtFormt.
-            FromDate = CStr(Format("01/Apr/" & Yr, RtDtFormt))
-            ToDate = CStr(Format("31/Mar/" & Yr + 1, RtDtFormt))
+            FromDate = CStr(Format(CDate("01/Apr/" & Yr), RtDtFormt))
+            ToDate = CStr(Format(CDate("31/Mar/" & Yr + 1), RtDtFormt))
         End If
         Exit Sub
 Errorhandler:

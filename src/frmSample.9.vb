@@ -140,7 +140,6 @@ Partial Public Class frmSample
         Call ChkMrffCustom()
         Exit Function
 ErrorHandler:
-        Resume
         ErrorHandler("OCX", "PassArgument")
     End Function
     

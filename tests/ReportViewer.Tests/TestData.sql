@@ -58,3 +58,21 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Drill-down: Item Totals (901) links to Sales Lines (902) by item, and from Amount by item and date range.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (901, 'Item Totals', 1, 'FROM SALES S', '', 'S.SALE_DATE', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc, Mrb_Param_List, Mrb_Param_Condition)
+    VALUES (902, 'Sales Lines', 1, 'FROM SALES S', '', 0, 0, 0, 'ITEM#ITEM,FROMDATE,TODATE',
+    'S.ITEM_NAME = ''$ITEM''#S.ITEM_NAME = ''$ITEM'' AND S.SALE_DATE BETWEEN ''$FROMDATE'' AND ''$TODATE''')
+GO
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_groupby, mrf_selected_field, mrf_link)
+    VALUES (901, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1, 1, 1, 'ReportId=902&Sales Lines&ITEM=$(S.ITEM_NAME)')
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field, mrf_link)
+    VALUES (901, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 'ReportId=902&Sales Lines&ITEM=$(S.ITEM_NAME)&FROMDATE=$(FROMDATE)&TODATE=$(TODATE)')
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
+    VALUES (902, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 8, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (902, 'S.ITEM_NAME', 'Item', 'Item', 'T', 2, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (902, 'S.AMOUNT', 'Amount', 'Amount', 'N', 3, 12, 1)
+GO
