@@ -37,16 +37,6 @@ Partial Public Class frmSample
                 'go to next sortedChild Row
                 currentRow = currentRow.GetSibling(Infragistics.Win.UltraWinGrid.SiblingRow.Next)
 
-                If currentRow.IsGroupByRow = False Then
-                    Exit While
-                End If
-
-                If (currentRow.Index + 1 <= grdReport.Rows.Count - 1) Then
-                    currentRow = grdReport.Rows(currentRow.Index + 1)
-                Else
-                    currentRow = grdReport.GetRow(Infragistics.Win.UltraWinGrid.ChildRow.First)
-                End If
-
                 If MatchText(currentRow) = True Then
                     grdReport.ActiveRow = currentRow
                     If (Not iCol Is Nothing) Then
@@ -421,9 +411,9 @@ Partial Public Class frmSample
                 FromDTPicker.Value = (DateSerial(Year(Today), Month(Today), Today.Day - 1))
                 ToDTPicker.Value = (DateSerial(Year(Today), Month(Today), Today.Day - 1))
             Case 2
-                ' DayOfWeek counts Sunday as 0. On a Wednesday p is 3, so From is today minus 2
+                ' Weeks start on Monday, so Sunday is 7. On a Wednesday p is 3, so From is today minus 2
                 ' (Monday) and To is today plus 4 (Sunday).
-                Dim p = Today.DayOfWeek
+                Dim p = Weekday(Today, FirstDayOfWeek.Monday)
                 FromDTPicker.Value = DateAdd(DateInterval.Day, (-(p - 1)), Today)
                 ToDTPicker.Value = DateAdd("d", (7 - p), Today)
             Case 3
