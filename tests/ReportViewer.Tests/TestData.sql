@@ -58,3 +58,19 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Related reports and notes (issue 7): three reports, 701 and 702 linked both ways.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (701, 'Daily Sales', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (702, 'Item Sales', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (703, 'Sales Quantities', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (701, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (702, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (703, 'S.QTY', 'Qty', 'Qty', 'N', 1, 10, 1)
+INSERT INTO Med_Related_Reports (Mrr_Report_id, Mrr_Related_Reportid) VALUES (701, 702)
+INSERT INTO Med_Related_Reports (Mrr_Report_id, Mrr_Related_Reportid) VALUES (702, 701)
+GO
