@@ -39,7 +39,7 @@ Public Class RelatedReportsTests
     End Sub
 
     Private Function Listed(ByVal frm As frmRelateReports) As String()
-        Return frm.lstReports.Items.Cast(Of CheckedListItem)().Select(Function(o) CStr(o.Id & " " & o.TextToDisplay)).ToArray()
+        Return frm.lstReports.Items.Cast(Of CheckedListItem)().Select(Function(o) CStr(o.Id & " " & o.TextToDisplay)).OrderBy(Function(s) s).ToArray()
     End Function
 
     Private Function Links() As Long
