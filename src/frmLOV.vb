@@ -12,7 +12,8 @@ Public Class frmLOV
     Dim sp() As String
     Dim mLovFilter As String
     ''' <summary>
-    ''' Holds "keys!#%&amp;names" after Return; otherwise an empty string. Example: ticking Alpha (key A1) and Beta (key B2) gives
+    ''' Holds "keys!#%&amp;names" after Return; otherwise an empty string. Example: ticking
+    ''' Alpha (key A1) and Beta (key B2) gives
     ''' 'A1','B2'!#%&amp;Alpha,Beta.
     ''' </summary>
     Public Property LovFilter() As String
