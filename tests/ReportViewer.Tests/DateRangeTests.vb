@@ -4,24 +4,7 @@
 ''' from Date.Today.
 ''' </summary>
 Public Class DateRangeTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
-    End Sub
-
-    Private Function OpenReport(ByVal iReportId As Integer) As frmSample
-        Dim oMdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
-        oMdi.Show()
-        oMdi.OnMenuClick(New ToolStripMenuItem With {.Tag = CStr(iReportId)}, EventArgs.Empty)
-        Return oMdi.MdiChildren.Last()
-    End Function
+    Inherits DatabaseTest
 
     ''' <summary>The From and To pickers as "yyyy-MM-dd .. yyyy-MM-dd".</summary>
     Private Function Range(ByVal frm As frmSample) As String

@@ -5,24 +5,11 @@ Imports Infragistics.Win.UltraWinGrid
 ''' row's item, and by the report's dates when the link carries FROMDATE/TODATE.
 ''' </summary>
 Public Class DrillDownTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
-    End Sub
+    Inherits DatabaseTest
 
     ''' <summary>Opens Item Totals from a menu item and applies December 2025, or no dates.</summary>
     Private Function ItemTotals(ByVal bDates As Boolean) As frmSample
-        Dim oMdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
-        oMdi.Show()
-        oMdi.OnMenuClick(New ToolStripMenuItem With {.Tag = "901"}, EventArgs.Empty)
-        Dim frm As frmSample = oMdi.MdiChildren.Last()
+        Dim frm As frmSample = OpenReport(901)
         frm.FromDTPicker.Value = #12/1/2025#
         frm.ToDTPicker.Value = #12/31/2025#
         frm.rbtnDontApply.Checked = Not bDates

@@ -3,17 +3,7 @@
 ''' from a menu item.
 ''' </summary>
 Public Class LoginTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
-    End Sub
+    Inherits DatabaseTest
 
     Private Function LoginForm(ByVal sDatabase As String) As frmDBConnections
         ' As the user does it: type the server, leave the box (the databases are listed), pick one.

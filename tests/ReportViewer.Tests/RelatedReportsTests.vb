@@ -5,26 +5,9 @@ Imports System.Reflection
 ''' reports list (open, link, unlink) and the note keeper (add, edit, show again), on reports 7xx.
 ''' </summary>
 Public Class RelatedReportsTests
-    Implements IDisposable
+    Inherits DatabaseTest
 
     Private ReadOnly m_Mdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
-
-    Public Sub New()
-        TestDatabase.Load()
-        m_Mdi.Show()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
-    End Sub
-
-    ''' <summary>Opens report nId as its menu item does.</summary>
-    Private Function OpenReport(ByVal nId As Integer) As frmSample
-        m_Mdi.OnMenuClick(New ToolStripMenuItem With {.Tag = CStr(nId)}, EventArgs.Empty)
-        Return m_Mdi.MdiChildren.Cast(Of frmSample)().Single(Function(f) f.ReportID = nId)
-    End Function
 
     ''' <summary>Clicks a Report Settings item of the report and returns the window it opens.</summary>
     Private Function OpenFrom(Of T As Form)(ByVal oReport As frmSample, ByVal sItem As String) As T

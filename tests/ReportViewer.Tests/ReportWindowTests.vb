@@ -7,15 +7,7 @@ Imports Infragistics.Win.UltraWinGrid
 ''' rules of the report query (txtQuery shows it).
 ''' </summary>
 Public Class ReportWindowTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseForms()
-    End Sub
+    Inherits DatabaseTest
 
     ''' <summary>A key as the control gets it (a form with KeyPreview gets its children's keys first).</summary>
     Private Shared Sub Press(ByVal oControl As Control, ByVal eKey As Keys)

@@ -4,15 +4,7 @@
 ''' Apple 2, Banana 1, Apple 3, Cherry 5, Banana 4.
 ''' </summary>
 Public Class SortFindTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseForms()
-    End Sub
+    Inherits DatabaseTest
 
     Private Shared Sub RaiseMouseDown(ByVal oControl As Control, ByVal oArgs As MouseEventArgs)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oControl, {oArgs})

@@ -90,3 +90,20 @@ Public Class Modals
     End Sub
 
 End Class
+
+''' <summary>
+''' A test class over the test database: each test starts with the data reloaded and the program
+''' connected, and ends with every form closed.
+''' </summary>
+Public MustInherit Class DatabaseTest
+    Implements IDisposable
+
+    Protected Sub New()
+        TestDatabase.Load()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseForms()
+    End Sub
+
+End Class

@@ -4,17 +4,7 @@
 ''' report 1001.
 ''' </summary>
 Public Class TextReportTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
-    End Sub
+    Inherits DatabaseTest
 
     Private Function NewReport(ByVal sFile As String) As RepMod
         Dim rep As New RepMod
