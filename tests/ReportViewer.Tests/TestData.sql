@@ -58,3 +58,23 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Report 801 (export and print preview tests): stock moves of today, grouped by store, value totalled.
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'STOCK_MOVE') DROP TABLE STOCK_MOVE
+GO
+CREATE TABLE STOCK_MOVE (MOVE_NO int NOT NULL, STORE varchar(20) NOT NULL, MOVE_DATE datetime NOT NULL, QTY int NOT NULL, MOVE_VALUE decimal(12,2) NOT NULL)
+GO
+INSERT INTO STOCK_MOVE VALUES (1, 'North Store', CAST(getdate() AS date), 3, 120.50)
+INSERT INTO STOCK_MOVE VALUES (2, 'South Store', CAST(getdate() AS date), 5, 80.00)
+INSERT INTO STOCK_MOVE VALUES (3, 'North Store', CAST(getdate() AS date), 2, 40.25)
+GO
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (801, 'Stock Moves', 1, 'FROM STOCK_MOVE M', '', 'M.MOVE_DATE', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_group, mrf_selected_field)
+    VALUES (801, 'M.STORE', 'Store', 'Store', 'T', 1, 20, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
+    VALUES (801, 'M.MOVE_NO', 'Move No', 'Move No', 'N', 2, 8, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (801, 'M.QTY', 'Qty', 'Qty', 'N', 3, 6, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_numeric_field, mrf_selected_field)
+    VALUES (801, 'M.MOVE_VALUE', 'Value', 'Value', 'N', 4, 12, 1, 2, 1)
+GO
