@@ -12,16 +12,11 @@ Public Class ExportTests
 
     Public Sub New()
         TestDatabase.Load()
-        Dim oMdi As New MdiFrm
-        oMdi.Show()
-        oMdi.OnMenuClick(New ToolStripMenuItem("Stock Moves") With {.Tag = "801"}, EventArgs.Empty)
-        m_Report = Assert.IsType(Of frmSample)(Assert.Single(oMdi.MdiChildren))
+        m_Report = OpenReport(801)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
+        CloseForms()
         File.Delete("801.xls")
         File.Delete("801.pdf")
     End Sub
