@@ -34,8 +34,9 @@ Namespace Infragistics.Win.UltraWinGrid
 
     ''' <summary>
     ''' Works out formula cells: numbers, + - * / and brackets, [KEY] (this row's value of a column,
-    ''' the stored value when the column refers to itself), [KEY(*)] and SUM(...) over the rows the
-    ''' grid shows. A division by zero gives a blank cell. Results are kept until a value changes.
+    ''' the stored value when the column refers to itself, also inside SUM), and SUM([KEY(*)]) over
+    ''' the rows the grid shows. A division by zero gives a blank cell. Results are kept until a
+    ''' value changes.
     ''' </summary>
     Friend Class FormulaCalc
         Private ReadOnly m_Grid As UltraGrid
@@ -134,7 +135,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 m_Pos += 1
                 Dim total As Double = 0
                 Do
-                    If Peek() = "["c Then
+                    If Peek() = "["c AndAlso m_Text.Substring(0, m_Text.IndexOf("]"c, m_Pos)).EndsWith("(*)") Then
                         total += ColumnSum(Reference())
                     Else
                         total += Expression()
