@@ -346,6 +346,7 @@ Public Class frmCommon
                         Case PropertyType.SetAverage
                             sqlQry = "Update med_report_field set mrf_average = " & iRow.Cells("Need Avg").Text & " where mrf_report_id = " & iRow.Cells("mrf_report_id").Text & " and mrf_title =  " & "'" & SqlText(iRow.Cells("mrf_title").Text) & "'"
                         Case PropertyType.ShowDenomination
+                            If iRow.Cells("Denoms").Tag Is Nothing Then Continue For
                             sqlQry = "Update med_report_field set mrf_num_deno = " & Val(iRow.Cells("Denoms").Tag) & " where mrf_report_id = " & iRow.Cells("mrf_report_id").Text & " and mrf_title =  " & "'" & SqlText(iRow.Cells("mrf_title").Text) & "'"
                         Case PropertyType.ShowTotal
                             sqlQry = "Update med_report_field set mrf_total = " & IIf(iRow.Cells("Total").Text = True, 1, 0) & " where mrf_report_id = " & iRow.Cells("mrf_report_id").Text & " and mrf_title =  " & "'" & SqlText(iRow.Cells("mrf_title").Text) & "'"
@@ -421,9 +422,10 @@ Public Class frmCommon
             Dim iBand As Infragistics.Win.UltraWinGrid.UltraGridBand
             iBand = my_Parent.grdReport.DisplayLayout.Bands(0)
             For Each iRow In grdRemove.DisplayLayout.Rows
+                If Not iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text)) Then Continue For
                 If iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) And iRow.Cells("mrf_type").Text = "N" Then
                     iBand.Columns(UCase(iRow.Cells("Fields").Text)).Format = my_Parent.DecimalPlaces(iRow.Cells("Formats").Text)
-                ElseIf iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) And iRow.Cells("mrf_type").Text = "D" Then
+                ElseIf iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) And iRow.Cells("mrf_type").Text = "D" And iRow.Cells("Formats").Text <> "" Then
                     iBand.Columns(UCase(iRow.Cells("Fields").Text)).Format = iRow.Cells("Formats").Text
                 End If
             Next
@@ -456,6 +458,7 @@ Public Class frmCommon
             Dim iLayout As Infragistics.Win.UltraWinGrid.UltraGridLayout
             iLayout = my_Parent.grdReport.DisplayLayout
             For Each iRow In grdRemove.DisplayLayout.Rows
+                If Not iLayout.Bands(0).Columns.Exists(UCase(iRow.Cells("Fields").Text)) Then Continue For
                 If iLayout.Bands(0).Columns.Exists(iLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).ToString) And iRow.Cells("Change Caption").Text <> "" Then
                     ' Captions always reach the parent grid in upper case.
                     iLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).Header.Caption = UCase(iRow.Cells("Change Caption").Text)
@@ -467,7 +470,7 @@ Public Class frmCommon
         End Try
     End Sub
     ''' <summary>
-    ''' Each checked field gets an unbound Double column named "&lt;FIELD&gt;_CON%", excluded from
+    ''' Each checked field gets an unbound Double column named "&lt;FIELD&gt;_Cont %", excluded from
     ''' the column chooser. The column holds that row's share of the column total as a percentage.
     ''' </summary>
     Public Sub AddContribution()
@@ -475,16 +478,16 @@ Public Class frmCommon
             Dim iBand As Infragistics.Win.UltraWinGrid.UltraGridBand
             iBand = my_Parent.grdReport.DisplayLayout.Bands(0)
             For Each iRow In grdRemove.DisplayLayout.Rows
-                If Me.grdRemove.DisplayLayout.Bands(0).Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text) & "_CON%").ToString) Then
-                    Me.grdRemove.DisplayLayout.Bands(0).Columns.Remove(iBand.Columns(UCase(iRow.Cells("Fields").Text) & "_CON%").ToString)
+                If iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text) & "_Cont %") Then
+                    iBand.Columns.Remove(UCase(iRow.Cells("Fields").Text) & "_Cont %")
                 End If
-                If CBool(iRow.Cells("Contribution").Text) = True Then
-                    iCol = iBand.Columns.Add(UCase(iRow.Cells("Fields").Text) & "_CON%")
+                If CBool(iRow.Cells("Contribution").Text) = True And iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text)) Then
+                    iCol = iBand.Columns.Add(UCase(iRow.Cells("Fields").Text) & "_Cont %")
                     iCol.DataType = GetType(Double)
                     iCol.ExcludeFromColumnChooser = Infragistics.Win.UltraWinGrid.ExcludeFromColumnChooser.True
                     ' For example, a value of 25 in a column summing to 200 gives (25/200)*100 =
                     ' 12.5.
-                    iCol.Formula = "([" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Key & "]/SUM([" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Key & "]))*100"
+                    iCol.Formula = "([" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Key & "]/SUM([" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Key & "(*)]))*100"
                 End If
             Next
             iBand = Nothing
@@ -512,16 +515,17 @@ Public Class frmCommon
         End Try
     End Sub
     ''' <summary>
-    ''' This works on the "Summary_&lt;column index&gt;" entries that SetTotal creates. Looking up a
-    ''' name that does not exist raises in the indexer.
+    ''' This works on the "Summary_&lt;column index&gt;" entries that SetTotal creates. Fields without
+    ''' a column or such an entry are passed over.
     ''' </summary>
     Private Sub SetGroupTotal()
         Try
             For Each iRow In grdRemove.DisplayLayout.Rows
+                If Not my_Parent.grdReport.DisplayLayout.Bands(0).Columns.Exists(UCase(iRow.Cells("Fields").Text)) OrElse Not my_Parent.grdReport.DisplayLayout.Bands(0).Summaries.Exists("Summary_" & my_Parent.grdReport.DisplayLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).Index) Then Continue For
                 If my_Parent.grdReport.DisplayLayout.Bands(0).Columns.Exists(my_Parent.grdReport.DisplayLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).ToString) And CBool(iRow.Cells("Group Total").Text) = True Then
                     my_Parent.grdReport.DisplayLayout.Bands(0).Summaries("Summary_" & my_Parent.grdReport.DisplayLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).Index).SummaryDisplayArea = Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.Bottom Or Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.GroupByRowsFooter
                 Else
-                    my_Parent.grdReport.DisplayLayout.Bands(0).Summaries("Summary_" & my_Parent.grdReport.DisplayLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).Index).SummaryDisplayArea = Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.Bottom
+                    my_Parent.grdReport.DisplayLayout.Bands(0).Summaries("Summary_" & my_Parent.grdReport.DisplayLayout.Bands(0).Columns(UCase(iRow.Cells("Fields").Text)).Index).SummaryDisplayArea = Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.GroupByRowsFooter
                 End If
             Next
         Catch ex As Exception
@@ -538,6 +542,7 @@ Public Class frmCommon
             Dim iBand As Infragistics.Win.UltraWinGrid.UltraGridBand
             iBand = my_Parent.grdReport.DisplayLayout.Bands(0)
             For Each iRow In grdRemove.DisplayLayout.Rows
+                If Not iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text)) Then Continue For
                 If iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) And CBool(iRow.Cells("Total").Text) = True Then
                     If iBand.Summaries.Exists("Summary_" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Index) Then
                         iBand.Summaries.RemoveAt(iBand.Summaries.IndexOf(iBand.Summaries("Summary_" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Index)))
@@ -563,6 +568,7 @@ Public Class frmCommon
             Dim iBand As Infragistics.Win.UltraWinGrid.UltraGridBand
             iBand = my_Parent.grdReport.DisplayLayout.Bands(0)
             For Each iRow In grdRemove.DisplayLayout.Rows
+                If Not iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text)) Then Continue For
                 If iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) And iRow.Cells("Need Avg").Text = 1 Then
                     If iBand.Summaries.Exists("Avg_" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Index) Then
                         iBand.Summaries.RemoveAt(iBand.Summaries.IndexOf(iBand.Summaries("Avg_" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).Index)))
@@ -593,6 +599,7 @@ Public Class frmCommon
             For Each iRow In grdRemove.DisplayLayout.Rows
                 uccCalcMgr = New Infragistics.Win.UltraWinCalcManager.UltraCalcManager(Me.Container)
                 my_Parent.grdReport.DisplayLayout.Grid.CalcManager = uccCalcMgr
+                If Not iBand.Columns.Exists(UCase(iRow.Cells("Fields").Text)) Or iRow.Cells("Denoms").Tag Is Nothing Then Continue For
                 If iBand.Columns.Exists(iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString) Then
                     iBand.Columns(UCase(iRow.Cells("Fields").Text)).Formula = "[" & iBand.Columns(UCase(iRow.Cells("Fields").Text)).ToString & "]/" & Val(iRow.Cells("Denoms").Tag) & ""
                 End If
