@@ -470,8 +470,8 @@ Partial Public Class frmSample
     End Sub
 
     Private Sub HideSerialNoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideSerialNoToolStripMenuItem.Click
-        ' CheckState is converted to Boolean, so both Checked and Indeterminate show the numbers.
-        Call ShowSerialNo(HideSerialNoToolStripMenuItem.CheckState)
+        ' A ticked item hides the numbers.
+        Call ShowSerialNo(Not HideSerialNoToolStripMenuItem.Checked)
     End Sub
     Private Sub ShowSerialNo(ByVal ShowSno As Boolean)
         Dim myObj As Infragistics.Win.UltraWinGrid.UltraGridOverride
@@ -482,6 +482,7 @@ Partial Public Class frmSample
             If Not ShowSno Then
                 myObj.RowSelectors = Infragistics.Win.DefaultableBoolean.False
             End If
+            HideSerialNoToolStripMenuItem.Checked = Not ShowSno
             ' Rows are numbered by their row index.
             myObj.RowSelectorNumberStyle = Infragistics.Win.UltraWinGrid.RowSelectorNumberStyle.RowIndex
             myObj.RowSelectorStyle = Infragistics.Win.HeaderStyle.Standard
@@ -534,6 +535,7 @@ Partial Public Class frmSample
         tfrmRelateReports.Show()
     End Sub
     Private Sub fn_EnableFullScreen(ByVal mFullScreen As Boolean)
+        mnuEnableFullScreen.Checked = mFullScreen
         If mFullScreen Then
             ' Full screen stretches all columns to fit the grid. Turning it off restores the
             ' default widths of band 0 columns only.

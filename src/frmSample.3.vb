@@ -533,6 +533,7 @@ Partial Public Class frmSample
                 da.Load(Cmd.ExecuteReader())
                 If da.Rows.Count = 0 Then
                     LookIn = False
+                    grdFilter.DataSource = Nothing
                     Exit Sub
                 End If
                 With grdFilter

@@ -254,6 +254,7 @@ Partial Public Class frmSample
                 strFieldQry = strFieldQry & ",isnull(mrf_grouptotalall,0) mrf_grouptotalall"
                 strFieldQry = strFieldQry & ",mrf_title Orig_mrf_title"
                 strFieldQry = strFieldQry & ",isnull(mrf_cont_perc,0) mrf_cont_perc"
+                strFieldQry = strFieldQry & ",isnull(mrf_grptot_not,0) mrf_grptot_not"
                 strFieldQry = strFieldQry & ",isnull(mrf_position,1) mrf_position"
                 ' Only fields that are selected, not removed and not marked as filters are loaded,
                 ' ordered by mrf_position.
@@ -335,8 +336,6 @@ Partial Public Class frmSample
                                     ' bottom in addition to the group footers.
                                     If dv(0)("mrf_grouptotalall") Then
                                         .Summaries("Summary_" & objCol.Index).SummaryDisplayArea = SummaryDisplayAreas.GroupByRowsFooter Or SummaryDisplayAreas.Bottom
-                                    Else
-                                        .Summaries("Summary_" & objCol.Index).SummaryDisplayArea = SummaryDisplayAreas.GroupByRowsFooter
                                     End If
                                 End If
                                 If dv(0)("mrf_average").ToString Then
@@ -355,6 +354,7 @@ Partial Public Class frmSample
                                 If dv(0)("mrf_Group").ToString Then
                                     ' Grouping columns are added as an ascending group-by.
                                     .SortedColumns.Add(objCol, False, True)
+                                    If dv(0)("mrf_grptot_not") = 1 Then grdReport.DisplayLayout.Override.SummaryDisplayArea = SummaryDisplayAreas.Bottom
                                 Else
                                     mnuGroupby.Checked = True
                                 End If

@@ -676,7 +676,9 @@ Partial Class frmSample
         '
         'ShowOnlyGroupTotalToolStripMenuItem
         '
+        Me.ShowOnlyGroupTotalToolStripMenuItem.Checked = True
         Me.ShowOnlyGroupTotalToolStripMenuItem.CheckOnClick = True
+        Me.ShowOnlyGroupTotalToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
         Me.ShowOnlyGroupTotalToolStripMenuItem.Name = "ShowOnlyGroupTotalToolStripMenuItem"
         Me.ShowOnlyGroupTotalToolStripMenuItem.Size = New System.Drawing.Size(208, 22)
         Me.ShowOnlyGroupTotalToolStripMenuItem.Text = "Show Only Group Total"
