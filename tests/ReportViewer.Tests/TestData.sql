@@ -58,3 +58,21 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- Report 601 (report settings): a group, a date, totals, a denominated column, a field not shown and a lookup filter.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (601, 'Sales Settings', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_group, mrf_selected_field)
+    VALUES (601, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (601, 'S.SALE_DATE', 'Sale Date', 'Sale Date', 'D', 2, 15, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (601, 'S.QTY', 'Qty', 'Qty', 'N', 3, 10, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field, mrf_numeric_field)
+    VALUES (601, 'S.AMOUNT', 'Amount', 'Amount', 'N', 4, 12, 1, 1, 2)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field, mrf_num_deno)
+    VALUES (601, 'S.AMOUNT*1000', 'Value', 'Value', 'N', 5, 12, 1, 1, 1000)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_selected_field)
+    VALUES (601, 'S.SALE_ID', 'Sale No', 'Sale No', 'N', 6, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
+    VALUES (601, 'S.ITEM_CODE', 'Item Code', 'Item Code', 'T', 7, 1, 'ITEM_NAME', 'ITEM_CODE', 'ITEMS', '', 'Item,Code,')
+GO
