@@ -120,6 +120,8 @@ Public Class frmCommon
                         sqlQry = "Select mrf_title,mrf_report_id,mrf_column,isnull(mrf_cont_perc,0) 'Contribution',mrf_title_default Fields from med_report_field where mrf_report_id = " & Val(my_RptId) & " and isnull(mrf_hide,0) = 0 and isnull(mrf_filter,0) = 0  and mrf_type in ('N') "
                 End Select
             End With
+            ' Fields carries the denomination suffix, as the report grid's column keys do.
+            If ColChooserScreen <> PropertyType.ShowDenomination And ColChooserScreen <> PropertyType.ChangeFieldsCaption Then sqlQry = Replace(sqlQry, "mrf_title_default Fields", "mrf_title_default + Case mrf_num_deno when 10 then ' in Ts' when 100 then ' in Hs' when 1000 then ' in Ths' when 10000 then ' in TTs' when 100000 then ' in Ls' when 10000000 then ' in Cr' else '' end Fields")
             ' An unknown screen value builds no query, so nothing is loaded.
             If sqlQry = "" Then Exit Sub
             Using Cn

@@ -203,20 +203,20 @@ Public Class ReportSettingsTests
     End Sub
 
     <Fact>
-    Public Sub ShowTotal_AddsAndRemovesSums_PassingOverFieldsNotInTheGrid()
+    Public Sub ShowTotal_AddsAndRemovesSums_OfDenominatedFieldsToo_PassingOverFieldsNotInTheGrid()
         Dim frm As frmSample = OpenReport()
         Using oModals As New Modals
-            Edit(frm.ShowTotalToolStripMenuItem, "Total", "Qty", True, "Amount", False, "Sale No", True)
+            Edit(frm.ShowTotalToolStripMenuItem, "Total", "Qty", True, "Value in Ths", False, "Sale No", True)
             Assert.Empty(oModals.Messages)
         End Using
         Dim oSummaries As SummarySettingsCollection = frm.grdReport.DisplayLayout.Bands(0).Summaries
         Assert.True(oSummaries.Exists("Summary_2"))
-        Assert.False(oSummaries.Exists("Summary_3"))
+        Assert.False(oSummaries.Exists("Summary_4"))
         Assert.Equal(True, Saved("mrf_total", "Qty"))
-        Assert.Equal(False, Saved("mrf_total", "Amount"))
+        Assert.Equal(False, Saved("mrf_total", "Value"))
         oSummaries = Reopen(frm).grdReport.DisplayLayout.Bands(0).Summaries
         Assert.True(oSummaries.Exists("Summary_2"))
-        Assert.False(oSummaries.Exists("Summary_3"))
+        Assert.False(oSummaries.Exists("Summary_4"))
     End Sub
 
     <Fact>
