@@ -12,16 +12,11 @@ Public Class ReportSettingsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            oForm.Dispose()
-        Next
+        CloseForms()
     End Sub
 
     Private Function OpenReport() As frmSample
-        Dim oMdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
-        oMdi.Show()
-        oMdi.OnMenuClick(New ToolStripMenuItem With {.Tag = "601"}, EventArgs.Empty)
-        Return oMdi.MdiChildren.OfType(Of frmSample)().Last()
+        Return TestDatabase.OpenReport(601)
     End Function
 
     Private Function Reopen(ByVal frm As frmSample) As frmSample

@@ -58,6 +58,103 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
     VALUES (103, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 1)
 GO
+-- TextReportTests: report 1001 with a skip space, a quick date flag and a repeated default title.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc, mrb_Skip_space)
+    VALUES (1001, 'Sales Text', 1, 'FROM SALES S', '', 0, 0, 0, 2)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1001, 'S.ITEM_NAME', 'Item', 'Name', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1001, 'S.AMOUNT', 'Amount', 'Name', 'N', 2, 12, 1)
+INSERT INTO med_report_field_filter (mrff_report_id, mrff_column, mrff_today, mrff_yesterday, mrff_thisweek, mrff_lastweek, mrff_thismonth, mrff_lastmonth, mrff_thisyear)
+    VALUES (1001, 'S.ITEM_NAME', 0, 0, 0, 0, 1, 0, 0)
+-- Date range (reports 5xx): SALES by date; 502 also has a time filter, so "Only Date" can be used.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, Mrb_time_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (501, 'Sales by Date', 0, 'FROM SALES S', '', 'S.SALE_DATE', 0, 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, Mrb_time_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (502, 'Sales by Time', 0, 'FROM SALES S', '', 'S.SALE_DATE', 1, 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
+    VALUES (501, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_selected_field)
+    VALUES (501, 'S.SALE_DATE', 'Sale Date', 'Sale Date', 'D', 2, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
+    VALUES (502, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
+-- Report 1101: the sales rows as they are, for sort, find and window switching.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (1101, 'Sales List', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1101, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (1101, 'S.QTY', 'Qty', 'Qty', 'N', 2, 10, 1)
+-- Related reports and notes (issue 7): three reports, 701 and 702 linked both ways.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (701, 'Daily Sales', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (702, 'Item Sales', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (703, 'Sales Quantities', 1, 'FROM SALES S', '', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (701, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (702, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (703, 'S.QTY', 'Qty', 'Qty', 'N', 1, 10, 1)
+INSERT INTO Med_Related_Reports (Mrr_Report_id, Mrr_Related_Reportid) VALUES (701, 702)
+INSERT INTO Med_Related_Reports (Mrr_Report_id, Mrr_Related_Reportid) VALUES (702, 701)
+GO
+-- Drill-down: Item Totals (901) links to Sales Lines (902) by item, and from Amount by item and date range.
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (901, 'Item Totals', 1, 'FROM SALES S', '', 'S.SALE_DATE', 0, 0, 0)
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc, Mrb_Param_List, Mrb_Param_Condition)
+    VALUES (902, 'Sales Lines', 1, 'FROM SALES S', '', 0, 0, 0, 'ITEM#ITEM,FROMDATE,TODATE',
+    'S.ITEM_NAME = ''$ITEM''#S.ITEM_NAME = ''$ITEM'' AND S.SALE_DATE BETWEEN ''$FROMDATE'' AND ''$TODATE''')
+GO
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_groupby, mrf_selected_field, mrf_link)
+    VALUES (901, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1, 1, 1, 'ReportId=902&Sales Lines&ITEM=$(S.ITEM_NAME)')
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field, mrf_link)
+    VALUES (901, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 'ReportId=902&Sales Lines&ITEM=$(S.ITEM_NAME)&FROMDATE=$(FROMDATE)&TODATE=$(TODATE)')
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
+    VALUES (902, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 8, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (902, 'S.ITEM_NAME', 'Item', 'Item', 'T', 2, 20, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (902, 'S.AMOUNT', 'Amount', 'Amount', 'N', 3, 12, 1)
+GO
+-- Report 201 (report window tests): an order book of its own, with today's orders, one lookup
+-- filter (party), one total (amount in thousands, also at the bottom), one group (party) and a
+-- hidden field.
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'ORDER_BOOK') DROP TABLE ORDER_BOOK
+GO
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'PARTY') DROP TABLE PARTY
+GO
+CREATE TABLE PARTY (PARTY_CODE varchar(10) NOT NULL, PARTY_NAME varchar(50) NOT NULL)
+GO
+CREATE TABLE ORDER_BOOK (ORDER_NO int NOT NULL, PARTY_CODE varchar(10) NOT NULL, PARTY_NAME varchar(50) NOT NULL,
+    ORDER_DATE datetime NOT NULL, QTY int NOT NULL, AMOUNT decimal(12,2) NOT NULL)
+GO
+INSERT INTO PARTY VALUES ('P1', 'Asha Traders')
+INSERT INTO PARTY VALUES ('P2', 'Bharat Stores')
+INSERT INTO PARTY VALUES ('P3', 'Crown Mart')
+INSERT INTO ORDER_BOOK VALUES (1, 'P1', 'Asha Traders', CAST(getdate() AS date), 10, 12500.00)
+INSERT INTO ORDER_BOOK VALUES (2, 'P2', 'Bharat Stores', CAST(getdate() AS date), 4, 7250.00)
+INSERT INTO ORDER_BOOK VALUES (3, 'P1', 'Asha Traders', CAST(getdate() AS date), 6, 30000.00)
+INSERT INTO ORDER_BOOK VALUES (4, 'P3', 'Crown Mart', '2020-01-15', 2, 5000.00)
+INSERT INTO ORDER_BOOK VALUES (5, 'P2', 'Bharat Stores', CAST(getdate() AS date), 0, 999.00)
+GO
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrb_date_filter, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (201, 'Order Book', 1, 'FROM ORDER_BOOK O', 'O.QTY > 0', 'O.ORDER_DATE', 0, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_group, mrf_selected_field)
+    VALUES (201, 'O.PARTY_NAME', 'Party', 'Party', 'T', 1, 20, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
+    VALUES (201, 'O.ORDER_DATE', 'Order Date', 'Order Date', 'D', 2, 14, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_hide, mrf_selected_field)
+    VALUES (201, 'O.ORDER_NO', 'Order No', 'Order No', 'N', 3, 8, 1, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (201, 'O.QTY', 'Qty', 'Qty', 'N', 4, 6, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_grouptotalall, mrf_numeric_field, mrf_num_deno, mrf_selected_field)
+    VALUES (201, 'O.AMOUNT', 'Amount', 'Amount', 'N', 5, 16, 1, 1, 2, 1000, 1)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
+    VALUES (201, 'O.PARTY_CODE', 'Party Code', 'Party Code', 'T', 6, 1, 'PARTY_NAME', 'PARTY_CODE', 'PARTY', '', 'Party,Code,')
+GO
 -- Report 601 (report settings): a group, a date, totals, a denominated column, a field not shown and a lookup filter.
 INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
     VALUES (601, 'Sales Settings', 1, 'FROM SALES S', '', 0, 0, 0)
