@@ -69,19 +69,19 @@ CREATE TABLE med_report_base (
     Mrb_Prnt_Cond int NULL,
     Mrb_Prnt_TitleHide int NULL,
     Mrb_Show_Dash int NULL,
-    mrb_sql varchar(max) NULL,
-    mrb_where varchar(max) NULL,
-    Mrb_Having varchar(max) NULL,
+    mrb_sql varchar(8000) NULL,
+    mrb_where varchar(8000) NULL,
+    Mrb_Having varchar(8000) NULL,
     mrb_Skip_space int NULL,
     mrb_catfldname varchar(100) NULL,
     mrb_category_code varchar(200) NULL,
-    mrb_procedure varchar(max) NULL,
+    mrb_procedure varchar(8000) NULL,
     mrb_retviewname varchar(500) NULL,
     mrb_fixedcol varchar(200) NULL,
     Mrb_Del_Field int NULL,
-    Mrb_Sql_From varchar(max) NULL,
+    Mrb_Sql_From varchar(8000) NULL,
     Mrb_Param_List varchar(1000) NULL,
-    Mrb_Param_Condition varchar(max) NULL
+    Mrb_Param_Condition varchar(8000) NULL
 )
 GO
 

@@ -2,11 +2,8 @@
 ' on that connection's own PostgreSQL connection, and keeps every answer until the batch has ended.
 Public Enum ColKind
     Bit
-    Int2
     Int4
     Int8
-    Float4
-    Float8
     [Decimal]
     DateTime
     NVarChar
@@ -28,7 +25,6 @@ Public Class Result
     Public Count As Long
     Public Command As Integer
     Public ErrorText As String
-    Public ErrorNumber As Integer = 50000
 End Class
 
 Public Class Engine
@@ -40,7 +36,7 @@ Public Class Engine
     Public Sub New(ByVal db As String)
         Database = db
         Dim b As New NpgsqlConnectionStringBuilder With {
-            .Host = Settings.PgHost, .Port = Settings.PgPort, .Username = Settings.PgUser,
+            .Host = "127.0.0.1", .Port = Settings.PgPort, .Username = "postgres",
             .Database = If(LCase(db) = "master", "postgres", LCase(db)),
             .SearchPath = "dbo,tsql,pg_catalog,public", .Options = "-c DateStyle=ISO,MDY",
             .Pooling = False, .CommandTimeout = 0, .Timeout = 15}
@@ -57,8 +53,8 @@ Public Class Engine
         Results = New List(Of Result)
         Tr = New Translator With {.Params = params}
         Try
-            For Each s In TSql.Parse(sql)
-                If Not Exec(s) Then Exit For
+            For Each s In TSql.Parse(sql, TSql.Tokenize(sql), 0)
+                Exec(s)
             Next
         Catch ex As Exception
             Dim pe = TryCast(ex, PostgresException)
@@ -68,38 +64,29 @@ Public Class Engine
         Return Results
     End Function
 
-    Private Function Exec(ByVal s As Stmt) As Boolean
+    Private Sub Exec(ByVal s As Stmt)
         Select Case s.Kind
             Case "BLOCK"
                 For Each b In s.Body
-                    If Not Exec(b) Then Return False
+                    Exec(b)
                 Next
             Case "IF"
-                If Truth(s.Cond) Then Return Exec(s.Body(0))
-                If s.ElseStmt IsNot Nothing Then Return Exec(s.ElseStmt)
-            Case "WHILE"
-                While Truth(s.Cond)
-                    If Not Exec(s.Body(0)) Then Return False
-                End While
+                If Truth(s.Cond) Then
+                    Exec(s.Body(0))
+                ElseIf s.ElseStmt IsNot Nothing Then
+                    Exec(s.ElseStmt)
+                End If
             Case "DECLARE"
                 For Each d In Tr.Declarations(s.Toks)
                     Tr.Vars(d.Item1) = d.Item2
                     SetVar(d.Item1, d.Item3)
                 Next
-            Case "SET"
-                If s.Toks.Count > 3 AndAlso s.Toks(1).Kind = TokKind.Var AndAlso s.Toks(2).IsSym("=") Then
-                    Tr.VarRef(s.Toks(1).Text)
-                    SetVar(s.Toks(1).Text.ToLowerInvariant(), s.Toks.GetRange(3, s.Toks.Count - 3))
-                End If
-            Case "RETURN"
-                Return False
             Case "MODULE"
                 CreateModule(s)
             Case Else
                 Statement(s)
         End Select
-        Return True
-    End Function
+    End Sub
 
     Private Function Truth(ByVal cond As List(Of Tok)) As Boolean
         Return Scalar("SELECT CASE WHEN " & Tr.Sql(cond, False) & " THEN 1 ELSE 0 END") = "1"
@@ -122,24 +109,17 @@ Public Class Engine
         End If
         Dim u = t(0).Up
         Select Case u
-            Case "SELECT", "WITH"
+            Case "SELECT"
                 Run(Tr.Sql(t, True), &HC1, True)
             Case "INSERT", "UPDATE", "DELETE"
                 Run(Tr.Sql(t, False), If(u = "INSERT", &HC3, If(u = "DELETE", &HC4, &HC5)), False)
-            Case "CREATE", "ALTER"
+            Case "CREATE"
                 Run(Tr.Sql(Tr.ColumnDefs(t), False), 0, False)
             Case "DROP"
                 Run(Tr.Sql(t, False), 0, False)
-                If t.Count > 2 AndAlso "FUNCTION PROCEDURE PROC VIEW".Split(" "c).Contains(t(1).Up) Then
+                If t.Count > 2 AndAlso (t(1).Is("FUNCTION") OrElse t(1).Is("VIEW")) Then
                     Scalar("DELETE FROM tsql.objtext WHERE name = " & TSql.Lit(t(t.Count - 1).Text.ToLowerInvariant()))
                 End If
-            Case "TRUNCATE", "GRANT"
-                Run(Tr.Sql(t, False), 0, False)
-            Case "BEGIN", "COMMIT", "ROLLBACK"
-                Run(If(u = "BEGIN", "BEGIN", u), 0, False)
-            Case "USE"
-                If t.Count > 1 AndAlso LCase(t(1).Text) <> LCase(Database) Then Throw New TSqlException("USE " & t(1).Text & ": this stand-in serves only the database named at login.")
-            Case "PRINT", "GO", "SET"
             Case "EXEC", "EXECUTE"
                 ExecProc(t.GetRange(1, t.Count - 1))
             Case Else
@@ -147,71 +127,46 @@ Public Class Engine
         End Select
     End Sub
 
-    ' EXEC name args: sp_helptext, a PostgreSQL procedure (CALL) or a function (its rows are the result).
+    ' EXEC name args: sp_helptext, or a procedure of the database (CALL).
     Private Sub ExecProc(ByVal t As List(Of Tok))
-        Dim p = 0
-        While p < t.Count AndAlso (t(p).IsSym(".") OrElse ((t(p).Kind = TokKind.Word OrElse t(p).Kind = TokKind.QIdent) AndAlso (p = 0 OrElse t(p - 1).IsSym("."))))
-            p += 1
+        Dim p = 1
+        While p + 1 < t.Count AndAlso t(p).IsSym(".")
+            p += 2
         End While
-        Dim name = t(p - 1).Text.ToLowerInvariant()
-        Dim args As New List(Of String)
-        If p < t.Count Then
-            For Each a In TSql.SplitTop(t.GetRange(p, t.Count - p), ",")
-                If a.Count > 2 AndAlso a(0).Kind = TokKind.Var AndAlso a(1).IsSym("=") Then a = a.GetRange(2, a.Count - 2)
-                a.RemoveAll(Function(k) k.Is("OUTPUT") OrElse k.Is("OUT"))
-                If name = "sp_helptext" Then
-                    HelpText(a(a.Count - 1).Text)
-                    Return
-                End If
-                args.Add(Tr.Sql(a, False))
-            Next
+        Dim args = If(p < t.Count, TSql.SplitTop(t.GetRange(p, t.Count - p), ","), New List(Of List(Of Tok)))
+        If t(p - 1).Is("sp_helptext") Then
+            HelpText(args(0)(args(0).Count - 1).Text)
+            Return
         End If
-        Dim kind = Scalar("SELECT p.prokind FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace WHERE p.proname = " &
-                          TSql.Lit(name) & " AND n.nspname IN ('dbo', 'public') LIMIT 1")
-        If kind Is Nothing Then Throw New TSqlException("Could not find stored procedure '" & t(p - 1).Text & "'.")
-        Dim target = Tr.Render(t.GetRange(0, p)) & "(" & String.Join(", ", args) & ")"
-        If kind = "p" Then Run("CALL " & target, 0, False) Else Run("SELECT * FROM " & target, &HC1, True)
+        Run("CALL " & Tr.Render(t.GetRange(0, p)) & "(" & String.Join(", ", args.Select(Function(a) Tr.Sql(a, False))) & ")", 0, False)
     End Sub
 
-    ' sp_helptext: the text the view or routine was created with, one row per line.
+    ' sp_helptext: the text the view or function was created with.
     Private Sub HelpText(ByVal name As String)
-        Dim key = name.Substring(name.LastIndexOf("."c) + 1).Trim("["c, "]"c).ToLowerInvariant()
-        Dim body = Scalar("SELECT body FROM tsql.objtext WHERE name = " & TSql.Lit(key))
+        Dim body = Scalar("SELECT body FROM tsql.objtext WHERE name = " & TSql.Lit(name.ToLowerInvariant()))
         If body Is Nothing Then Throw New TSqlException("The object '" & name & "' does not exist in database '" & Database & "' or is invalid for this operation.")
-        Dim r As New Result With {.Columns = New List(Of ColInfo) From {New ColInfo With {.Name = "Text", .Kind = ColKind.NVarChar}}, .HasCount = True, .Command = &HC1}
-        For Each line In RegularExpressions.Regex.Split(body, "(?<=\n)")
-            If line <> "" Then r.Rows.Add(New String() {line})
-        Next
-        r.Count = r.Rows.Count
+        Dim r As New Result With {.Columns = New List(Of ColInfo) From {New ColInfo With {.Name = "Text", .Kind = ColKind.NVarChar}}, .HasCount = True, .Count = 1, .Command = &HC1}
+        r.Rows.Add(New String() {body})
+        Finish(r)
         Results.Add(r)
     End Sub
 
-    ' CREATE/ALTER VIEW, FUNCTION or PROCEDURE; the T-SQL text is kept for sp_helptext (as CREATE).
+    ' CREATE VIEW, ALTER VIEW or CREATE FUNCTION; the T-SQL text is kept for sp_helptext (as CREATE).
     Private Sub CreateModule(ByVal s As Stmt)
         Dim t = s.Toks
-        Dim k = If(t(1).Is("OR"), 3, 1)
-        Dim alter = t(0).Is("ALTER") OrElse k = 3
-        Dim p = k + 1
-        While p < t.Count AndAlso (t(p).IsSym(".") OrElse t(p).Kind = TokKind.Word OrElse t(p).Kind = TokKind.QIdent) AndAlso Not t(p).Is("AS")
-            p += 1
+        Dim p = 3
+        While t(p).IsSym(".")
+            p += 2
         End While
         Dim key = t(p - 1).Text.ToLowerInvariant()
-        Dim name = Tr.Render(t.GetRange(k + 1, p - k - 1))
-        Select Case t(k).Up
-            Case "VIEW"
-                Dim a = p
-                While Not t(a).Is("AS")
-                    a += 1
-                End While
-                Dim cols = Tr.Render(t.GetRange(p, a - p))
-                Run(If(alter, "DROP VIEW IF EXISTS " & name & "; ", "") & "CREATE VIEW " & name & " " & cols & " AS " &
-                    Tr.Sql(t.GetRange(a + 1, t.Count - a - 1), False), 0, False)
-            Case "FUNCTION", "PROCEDURE", "PROC"
-                Run(New Translator().Routine(t, alter), 0, False)
-            Case Else
-                Throw New TSqlException("CREATE " & t(k).Text & " is not supported by this stand-in.")
-        End Select
-        Dim src = RegularExpressions.Regex.Replace(s.Source, "^\s*(CREATE\s+OR\s+ALTER|ALTER)\b", "CREATE", RegularExpressions.RegexOptions.IgnoreCase)
+        Dim name = Tr.Render(t.GetRange(2, p - 2))
+        If t(1).Is("VIEW") Then
+            If t(0).Is("ALTER") Then Scalar("DROP VIEW IF EXISTS " & name)
+            Run("CREATE VIEW " & name & " AS " & Tr.Sql(t.GetRange(p + 1, t.Count - p - 1), False), 0, False)
+        Else
+            Run(New Translator().Routine(t, name, p), 0, False)
+        End If
+        Dim src = RegularExpressions.Regex.Replace(s.Source, "^\s*ALTER\b", "CREATE", RegularExpressions.RegexOptions.IgnoreCase)
         Scalar("INSERT INTO tsql.objtext VALUES (" & TSql.Lit(key) & ", " & TSql.Lit(src) & ") ON CONFLICT (name) DO UPDATE SET body = excluded.body")
     End Sub
 
@@ -223,89 +178,60 @@ Public Class Engine
         End Using
     End Function
 
-    ' Runs PostgreSQL text; result sets are kept when rows is set, else only counted.
+    ' Runs one PostgreSQL statement; its result set is kept when rows is set, else only counted.
     Private Sub Run(ByVal sql As String, ByVal cmd As Integer, ByVal rows As Boolean)
-        Dim found As New List(Of Result)
-        Dim affected As Integer
-        Dim bitCheck = False
+        Dim res As New Result With {.HasCount = True, .Command = cmd}
         Using c As New NpgsqlCommand(sql, Pg)
             c.AllResultTypesAreUnknown = True
             Using r = c.ExecuteReader()
-                Do
-                    If r.FieldCount = 0 Then Continue Do
-                    Dim res As New Result With {.HasCount = True, .Command = &HC1, .Columns = New List(Of ColInfo)}
+                If rows AndAlso r.FieldCount > 0 Then
+                    res.Columns = New List(Of ColInfo)
                     Dim schema = r.GetColumnSchema()
                     For i = 0 To r.FieldCount - 1
                         Dim col As New ColInfo With {.Name = r.GetName(i), .Kind = KindOf(r.GetDataTypeName(i)), .Scale = -1}
                         If col.Name = "?column?" Then col.Name = ""
                         If col.Kind = ColKind.Decimal AndAlso schema(i).NumericScale.HasValue AndAlso schema(i).NumericScale.Value >= 0 AndAlso schema(i).NumericScale.Value <= 38 Then col.Scale = schema(i).NumericScale.Value
-                        If col.Kind = ColKind.Int2 AndAlso schema(i).TableOID <> 0 Then
-                            col.Name &= ChrW(0) & schema(i).TableOID & ":" & schema(i).ColumnAttributeNumber
-                            bitCheck = True
-                        End If
                         res.Columns.Add(col)
                     Next
-                    While r.Read()
+                End If
+                While r.Read()
+                    If res.Columns IsNot Nothing Then
                         Dim row(r.FieldCount - 1) As String
                         For i = 0 To r.FieldCount - 1
                             If Not r.IsDBNull(i) Then row(i) = r.GetString(i)
                         Next
-                        If rows Then res.Rows.Add(row)
-                        res.Count += 1
-                    End While
-                    found.Add(res)
-                Loop While r.NextResult()
-                affected = r.RecordsAffected
+                        res.Rows.Add(row)
+                    End If
+                    res.Count += 1
+                End While
+                If r.FieldCount = 0 Then
+                    res.HasCount = r.RecordsAffected >= 0
+                    res.Count = Math.Max(0, r.RecordsAffected)
+                End If
             End Using
         End Using
-        If found.Count = 0 Then found.Add(New Result With {.HasCount = affected >= 0, .Count = Math.Max(0, affected), .Command = cmd})
-        Dim bits As New HashSet(Of String)
-        If bitCheck Then
-            Using c As New NpgsqlCommand("SELECT attrelid::text || ':' || attnum FROM pg_attribute WHERE atttypid = 'tsql.bit'::regtype", Pg)
-                Using r = c.ExecuteReader()
-                    While r.Read()
-                        bits.Add(r.GetString(0))
-                    End While
-                End Using
-            End Using
-        End If
-        For Each res In found
-            If res.Columns IsNot Nothing Then
-                If Not rows Then
-                    res.Columns = Nothing
-                Else
-                    Finish(res, bits)
-                End If
-            End If
-            Results.Add(res)
-        Next
+        If res.Columns IsNot Nothing Then Finish(res)
+        Results.Add(res)
     End Sub
 
+    ' bit is a smallint domain, which PostgreSQL sends as smallint; the stand-in makes no other smallint.
     Private Shared Function KindOf(ByVal pgType As String) As ColKind
         Dim facets = pgType.IndexOf("("c)
         If facets >= 0 Then pgType = pgType.Remove(facets, pgType.IndexOf(")"c) - facets + 1)
         Select Case pgType
-            Case "smallint" : Return ColKind.Int2
+            Case "smallint" : Return ColKind.Bit
             Case "integer" : Return ColKind.Int4
-            Case "bigint", "oid" : Return ColKind.Int8
-            Case "boolean" : Return ColKind.Bit
-            Case "real" : Return ColKind.Float4
-            Case "double precision" : Return ColKind.Float8
+            Case "bigint" : Return ColKind.Int8
             Case "numeric" : Return ColKind.Decimal
-            Case "timestamp without time zone", "timestamp with time zone", "date" : Return ColKind.DateTime
+            Case "timestamp without time zone" : Return ColKind.DateTime
             Case Else : Return ColKind.NVarChar
         End Select
     End Function
 
-    ' Settles what only the rows tell: bit columns, the scale of a numeric without one, and nvarchar(max).
-    Private Shared Sub Finish(ByVal res As Result, ByVal bits As HashSet(Of String))
+    ' Settles what only the rows tell: the scale of a numeric without one, and nvarchar(max).
+    Private Shared Sub Finish(ByVal res As Result)
         For i = 0 To res.Columns.Count - 1
             Dim c = res.Columns(i)
-            Dim z = c.Name.IndexOf(ChrW(0))
-            If z >= 0 Then
-                If bits.Contains(c.Name.Substring(z + 1)) Then c.Kind = ColKind.Bit
-                c.Name = c.Name.Substring(0, z)
-            End If
             If c.Kind = ColKind.Decimal AndAlso c.Scale < 0 Then
                 Dim scale = 0
                 Dim whole = 1

@@ -4,18 +4,11 @@
 '   SqlServer.exe load <database> <file.sql> [--port N]
 Public Module Settings
     Public Port As Integer = 1433
-    Public PgHost As String = "127.0.0.1"
     Public PgPort As Integer = 5433
-    Public PgUser As String = "postgres"
 End Module
 
 Module Program
     Function Main(ByVal args As String()) As Integer
-        Dim app = System.Configuration.ConfigurationManager.AppSettings
-        If app("Port") IsNot Nothing Then Settings.Port = CInt(app("Port"))
-        If app("PgHost") IsNot Nothing Then Settings.PgHost = app("PgHost")
-        If app("PgPort") IsNot Nothing Then Settings.PgPort = CInt(app("PgPort"))
-        If app("PgUser") IsNot Nothing Then Settings.PgUser = app("PgUser")
         Dim rest As New List(Of String)
         For i = 0 To args.Length - 1
             If args(i) = "--port" Then
@@ -31,7 +24,7 @@ Module Program
         If rest.Count = 3 AndAlso rest(0) = "load" Then Return Load(rest(1), rest(2))
         Dim listener As New TcpListener(IPAddress.Loopback, Settings.Port)
         listener.Start()
-        Console.WriteLine("SQL Server stand-in listening on 127.0.0.1," & Settings.Port & " (PostgreSQL " & Settings.PgHost & ":" & Settings.PgPort & ")")
+        Console.WriteLine("SQL Server stand-in listening on 127.0.0.1," & Settings.Port & " (PostgreSQL 127.0.0.1:" & Settings.PgPort & ")")
         Do
             Dim client = listener.AcceptTcpClient()
             Dim worker As New Threading.Thread(AddressOf New TdsConnection(client).Run)
@@ -48,7 +41,7 @@ Module Program
                 Dim cmd As New SqlClient.SqlCommand("Select count(*) from sysdatabases where name = @name", cn)
                 cmd.Parameters.AddWithValue("@name", db)
                 If CInt(cmd.ExecuteScalar()) = 0 Then
-                    Call New SqlClient.SqlCommand("Create Database [" & db.Replace("]", "]]") & "]", cn).ExecuteNonQuery()
+                    Call New SqlClient.SqlCommand("Create Database [" & db & "]", cn).ExecuteNonQuery()
                 End If
             End Using
             Using cn As New SqlClient.SqlConnection(server & db)

@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft SQL Server: one client connection speaking TDS 7.4 (PRELOGIN, LOGIN7, SQL batch,
-' RPC sp_executesql, ATTENTION), with SMP framing when the client asks for MARS. Each request is run to its
+' RPC sp_executesql), with SMP framing when the client asks for MARS. Each request is run to its
 ' end on the connection's Engine and its whole answer is buffered before it is sent.
 Public Class TdsConnection
     Private ReadOnly Client As TcpClient
@@ -116,8 +116,6 @@ Public Class TdsConnection
                     w.Results(Engine.RunBatch(sql, New Dictionary(Of String, String)), False)
                 Case 3
                     Rpc(data, w)
-                Case 6
-                    w.Done(&HFD, &H20, 0, 0)
                 Case Else
                     Throw New NotSupportedException("TDS message type " & type & " is not supported by this stand-in.")
             End Select
@@ -168,42 +166,23 @@ Public Class TdsConnection
         w.Done(&HFD, 0, 0, 0)
     End Sub
 
-    ' RPC: sp_executesql (by id 10 or by name) with its statement, declarations and typed parameters.
+    ' RPC sp_executesql (by its id, 10) with its statement, declarations and parameters.
     Private Sub Rpc(ByVal d As Byte(), ByVal w As TokenWriter)
         Dim p = BitConverter.ToInt32(d, 0)
-        Dim nameLen As Integer = BitConverter.ToUInt16(d, p)
-        p += 2
-        Dim proc As String
-        If nameLen = &HFFFF Then
-            proc = If(BitConverter.ToUInt16(d, p) = 10, "sp_executesql", "procid " & BitConverter.ToUInt16(d, p))
-            p += 2
-        Else
-            proc = Encoding.Unicode.GetString(d, p, nameLen * 2)
-            p += nameLen * 2
-        End If
-        p += 2
+        If BitConverter.ToUInt16(d, p) <> &HFFFF OrElse BitConverter.ToUInt16(d, p + 2) <> 10 Then Throw New NotSupportedException("Only the RPC sp_executesql is supported by this stand-in.")
+        p += 6
         Dim values As New List(Of KeyValuePair(Of String, Object))
-        While p < d.Length AndAlso d(p) <> &HFF AndAlso d(p) <> &H80
+        While p < d.Length
             Dim n = d(p)
             Dim name = Encoding.Unicode.GetString(d, p + 1, n * 2)
             p += 1 + n * 2 + 1
             values.Add(New KeyValuePair(Of String, Object)(name, ParamReader.Read(d, p)))
         End While
-        Dim results As List(Of Result)
-        If LCase(proc) = "sp_executesql" AndAlso values.Count > 0 Then
-            Dim args As New Dictionary(Of String, String)
-            For i = 2 To values.Count - 1
-                args(LCase(values(i).Key)) = ParamReader.Literal(values(i).Value)
-            Next
-            results = Engine.RunBatch(CStr(values(0).Value), args)
-        Else
-            Dim sql = "EXEC " & proc
-            For i = 0 To values.Count - 1
-                sql &= If(i = 0, " ", ", ") & ParamReader.Literal(values(i).Value)
-            Next
-            results = Engine.RunBatch(sql, New Dictionary(Of String, String))
-        End If
-        w.Results(results, True)
+        Dim args As New Dictionary(Of String, String)
+        For i = 2 To values.Count - 1
+            args(LCase(values(i).Key)) = ParamReader.Literal(values(i).Value)
+        Next
+        w.Results(Engine.RunBatch(CStr(values(0).Value), args), True)
     End Sub
 
     Private Sub SendMessage(ByVal s As Session, ByVal payload As Byte())
@@ -245,119 +224,29 @@ Public Class TdsConnection
     End Sub
 End Class
 
-' Reads one RPC parameter (TYPE_INFO and value) and writes it as a PostgreSQL literal.
+' Reads one RPC parameter (TYPE_INFO and value) of the types SqlClient sends here, intn and nvarchar, and
+' writes it as a PostgreSQL literal.
 Public Module ParamReader
     Public Function Read(ByVal d As Byte(), ByRef p As Integer) As Object
         Dim t = d(p)
-        p += 1
-        Select Case t
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24
-                p += 1
-                Dim len = d(p)
-                p += 1
-                Dim v = Slice(d, p, len)
-                p += len
-                If len = 0 Then Return DBNull.Value
-                Select Case t
-                    Case &H26
-                        Select Case len
-                            Case 1 : Return CLng(v(0))
-                            Case 2 : Return CLng(BitConverter.ToInt16(v, 0))
-                            Case 4 : Return CLng(BitConverter.ToInt32(v, 0))
-                            Case Else : Return BitConverter.ToInt64(v, 0)
-                        End Select
-                    Case &H68 : Return v(0) <> 0
-                    Case &H6D : Return If(len = 4, CDbl(BitConverter.ToSingle(v, 0)), BitConverter.ToDouble(v, 0))
-                    Case &H6E
-                        If len = 4 Then Return CDec(BitConverter.ToInt32(v, 0)) / 10000D
-                        Return CDec((CLng(BitConverter.ToInt32(v, 0)) << 32) Or BitConverter.ToUInt32(v, 4)) / 10000D
-                    Case &H6F
-                        If len = 4 Then Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(v, 0)).AddMinutes(BitConverter.ToUInt16(v, 2))
-                        Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(v, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(v, 4) * 10 / 3.0))
-                    Case Else : Return New Guid(v)
-                End Select
-            Case &H6A, &H6C
-                Dim scale = d(p + 2)
-                p += 3
-                Dim len = d(p)
-                p += 1
-                If len = 0 Then Return DBNull.Value
-                Dim mag = Slice(d, p + 1, len - 1)
-                ReDim Preserve mag(mag.Length)
-                Dim digits = New System.Numerics.BigInteger(mag).ToString().PadLeft(scale + 1, "0"c)
-                Dim text = If(d(p) = 0, "-", "") & digits.Substring(0, digits.Length - scale) & If(scale > 0, "." & digits.Substring(digits.Length - scale), "")
-                p += len
-                Return Decimal.Parse(text, Globalization.CultureInfo.InvariantCulture)
-            Case &HE7, &HA7, &HEF, &HAF, &HA5, &HAD
-                Dim max As Integer = BitConverter.ToUInt16(d, p)
-                p += 2
-                If t <> &HA5 AndAlso t <> &HAD Then p += 5
-                Dim bytes As Byte()
-                If max = &HFFFF Then
-                    Dim total = BitConverter.ToUInt64(d, p)
-                    p += 8
-                    If total = &HFFFFFFFFFFFFFFFFUL Then Return DBNull.Value
-                    Dim ms As New MemoryStream
-                    Do
-                        Dim chunk = BitConverter.ToInt32(d, p)
-                        p += 4
-                        If chunk = 0 Then Exit Do
-                        ms.Write(d, p, chunk)
-                        p += chunk
-                    Loop
-                    bytes = ms.ToArray()
-                Else
-                    Dim len As Integer = BitConverter.ToUInt16(d, p)
-                    p += 2
-                    If len = &HFFFF Then Return DBNull.Value
-                    bytes = Slice(d, p, len)
-                    p += len
-                End If
-                If t = &HA5 OrElse t = &HAD Then Return bytes
-                If t = &HE7 OrElse t = &HEF Then Return Encoding.Unicode.GetString(bytes)
-                Return Encoding.GetEncoding(1252).GetString(bytes)
-            Case &H28, &H29, &H2A, &H2B
-                Dim scale = If(t = &H28, 0, CInt(d(p)))
-                If t <> &H28 Then p += 1
-                Dim len = d(p)
-                p += 1
-                Dim v = Slice(d, p, len)
-                p += len
-                If len = 0 Then Return DBNull.Value
-                Dim timeLen = If(t = &H28, 0, If(scale <= 2, 3, If(scale <= 4, 4, 5)))
-                Dim result As DateTime = DateTime.MinValue
-                If t <> &H29 Then result = result.AddDays(v(timeLen) + v(timeLen + 1) * 256 + v(timeLen + 2) * 65536)
-                If t <> &H28 Then
-                    Dim units As Long = 0
-                    For i = timeLen - 1 To 0 Step -1
-                        units = units * 256 + v(i)
-                    Next
-                    result = result.AddTicks(units * CLng(10 ^ (7 - scale)))
-                End If
-                Return result
-            Case Else
-                Throw New NotSupportedException("Unsupported parameter type 0x" & Hex(t))
-        End Select
-    End Function
-
-    Private Function Slice(ByVal d As Byte(), ByVal p As Integer, ByVal n As Integer) As Byte()
-        Dim b(n - 1) As Byte
-        Array.Copy(d, p, b, 0, n)
-        Return b
+        If t = &H26 Then
+            Dim len = d(p + 2)
+            p += 3 + len
+            If len = 0 Then Return DBNull.Value
+            Return If(len = 4, CLng(BitConverter.ToInt32(d, p - 4)), BitConverter.ToInt64(d, p - 8))
+        End If
+        If t <> &HE7 OrElse BitConverter.ToUInt16(d, p + 1) = &HFFFF Then Throw New NotSupportedException("Unsupported parameter type 0x" & Hex(t))
+        Dim bytes As Integer = BitConverter.ToUInt16(d, p + 8)
+        p += 10
+        If bytes = &HFFFF Then Return DBNull.Value
+        p += bytes
+        Return Encoding.Unicode.GetString(d, p - bytes, bytes)
     End Function
 
     Public Function Literal(ByVal v As Object) As String
-        Dim inv = Globalization.CultureInfo.InvariantCulture
-        If v Is Nothing OrElse TypeOf v Is DBNull Then Return "NULL"
-        If TypeOf v Is String Then Return "'" & CStr(v).Replace("'", "''") & "'"
-        If TypeOf v Is Boolean Then Return If(CBool(v), "1", "0")
-        If TypeOf v Is Long Then Return CLng(v).ToString(inv)
-        If TypeOf v Is Double Then Return "'" & CDbl(v).ToString("R", inv) & "'::float8"
-        If TypeOf v Is Decimal Then Return CDec(v).ToString(inv)
-        If TypeOf v Is DateTime Then Return "'" & CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fffffff", inv) & "'::timestamp"
-        If TypeOf v Is Guid Then Return "'" & v.ToString() & "'::uuid"
-        If TypeOf v Is Byte() Then Return "'\x" & BitConverter.ToString(CType(v, Byte())).Replace("-", "") & "'::bytea"
-        Return "'" & v.ToString().Replace("'", "''") & "'"
+        If TypeOf v Is DBNull Then Return "NULL"
+        If TypeOf v Is String Then Return TSql.Lit(CStr(v))
+        Return CLng(v).ToString(Globalization.CultureInfo.InvariantCulture)
     End Function
 End Module
 
@@ -433,7 +322,7 @@ Public Class TokenWriter
             Dim r = list(i)
             Dim more = If(rpc OrElse i < list.Count - 1, 1, 0)
             If r.ErrorText IsNot Nothing Then
-                [Error](r.ErrorNumber, 16, r.ErrorText)
+                [Error](50000, 16, r.ErrorText)
                 If Not rpc Then Done(&HFD, 2 Or more, 0, 0)
                 Continue For
             End If
@@ -464,10 +353,10 @@ Public Class TokenWriter
             Select Case c.Kind
                 Case ColKind.Bit
                     W.Write(New Byte() {&H68, 1})
-                Case ColKind.Int2, ColKind.Int4, ColKind.Int8
-                    W.Write(New Byte() {&H26, CByte(If(c.Kind = ColKind.Int2, 2, If(c.Kind = ColKind.Int4, 4, 8)))})
-                Case ColKind.Float4, ColKind.Float8
-                    W.Write(New Byte() {&H6D, CByte(If(c.Kind = ColKind.Float4, 4, 8))})
+                Case ColKind.Int4
+                    W.Write(New Byte() {&H26, 4})
+                Case ColKind.Int8
+                    W.Write(New Byte() {&H26, 8})
                 Case ColKind.Decimal
                     W.Write(New Byte() {&H6A, 17, 38, CByte(c.Scale)})
                 Case ColKind.DateTime
@@ -481,86 +370,61 @@ Public Class TokenWriter
         Next
     End Sub
 
+    ' Each value with its length; NULL is length 0, for nvarchar all ones.
     Private Sub WriteRow(ByVal r As Result, ByVal row As String())
         Dim inv = Globalization.CultureInfo.InvariantCulture
         W.Write(CByte(&HD1))
         For i = 0 To r.Columns.Count - 1
             Dim c = r.Columns(i)
             Dim v = row(i)
+            If v Is Nothing Then
+                If c.Kind <> ColKind.NVarChar Then
+                    W.Write(CByte(0))
+                ElseIf c.Max Then
+                    W.Write(&HFFFFFFFFFFFFFFFFUL)
+                Else
+                    W.Write(CUShort(&HFFFF))
+                End If
+                Continue For
+            End If
             Select Case c.Kind
                 Case ColKind.Bit
-                    If v Is Nothing Then
-                        W.Write(CByte(0))
-                    Else
-                        W.Write(CByte(1))
-                        W.Write(CByte(If(v = "t" OrElse (v <> "f" AndAlso v <> "0"), 1, 0)))
-                    End If
-                Case ColKind.Int2, ColKind.Int4, ColKind.Int8
-                    If v Is Nothing Then
-                        W.Write(CByte(0))
-                    ElseIf c.Kind = ColKind.Int2 Then
-                        W.Write(CByte(2))
-                        W.Write(Short.Parse(v, inv))
-                    ElseIf c.Kind = ColKind.Int4 Then
-                        W.Write(CByte(4))
-                        W.Write(Integer.Parse(v, inv))
-                    Else
-                        W.Write(CByte(8))
-                        W.Write(Long.Parse(v, inv))
-                    End If
-                Case ColKind.Float4, ColKind.Float8
-                    If v Is Nothing Then
-                        W.Write(CByte(0))
-                    ElseIf c.Kind = ColKind.Float4 Then
-                        W.Write(CByte(4))
-                        W.Write(Single.Parse(v, inv))
-                    Else
-                        W.Write(CByte(8))
-                        W.Write(Double.Parse(v, inv))
-                    End If
+                    W.Write(CByte(1))
+                    W.Write(CByte(If(v = "0", 0, 1)))
+                Case ColKind.Int4
+                    W.Write(CByte(4))
+                    W.Write(Integer.Parse(v, inv))
+                Case ColKind.Int8
+                    W.Write(CByte(8))
+                    W.Write(Long.Parse(v, inv))
                 Case ColKind.Decimal
-                    If v Is Nothing Then
-                        W.Write(CByte(0))
-                    Else
-                        W.Write(CByte(17))
-                        Dim neg = v.StartsWith("-")
-                        Dim parts = v.TrimStart("-"c).Split("."c)
-                        Dim frac = If(parts.Length > 1, parts(1), "")
-                        frac = If(frac.Length >= c.Scale, frac.Substring(0, c.Scale), frac.PadRight(c.Scale, "0"c))
-                        Dim mag = System.Numerics.BigInteger.Parse(parts(0) & frac, inv).ToByteArray()
-                        Dim b(15) As Byte
-                        Array.Copy(mag, b, Math.Min(16, mag.Length))
-                        W.Write(CByte(If(neg, 0, 1)))
-                        W.Write(b)
-                    End If
+                    W.Write(CByte(17))
+                    Dim neg = v.StartsWith("-")
+                    Dim parts = v.TrimStart("-"c).Split("."c)
+                    Dim frac = If(parts.Length > 1, parts(1), "")
+                    frac = If(frac.Length >= c.Scale, frac.Substring(0, c.Scale), frac.PadRight(c.Scale, "0"c))
+                    Dim mag = System.Numerics.BigInteger.Parse(parts(0) & frac, inv).ToByteArray()
+                    Dim b(15) As Byte
+                    Array.Copy(mag, b, Math.Min(16, mag.Length))
+                    W.Write(CByte(If(neg, 0, 1)))
+                    W.Write(b)
                 Case ColKind.DateTime
-                    If v Is Nothing Then
-                        W.Write(CByte(0))
-                    Else
-                        Dim d = DateTime.Parse(v, inv, Globalization.DateTimeStyles.None)
-                        Dim days = CInt((d.Date - New DateTime(1900, 1, 1)).TotalDays)
-                        Dim ticks = CUInt(Math.Min(25919999.0, Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
-                        W.Write(CByte(8))
-                        W.Write(days)
-                        W.Write(ticks)
-                    End If
+                    Dim d = DateTime.Parse(v, inv, Globalization.DateTimeStyles.None)
+                    Dim days = CInt((d.Date - New DateTime(1900, 1, 1)).TotalDays)
+                    Dim ticks = CUInt(Math.Min(25919999.0, Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
+                    W.Write(CByte(8))
+                    W.Write(days)
+                    W.Write(ticks)
                 Case ColKind.NVarChar
+                    Dim b = Encoding.Unicode.GetBytes(v)
                     If c.Max Then
-                        If v Is Nothing Then
-                            W.Write(&HFFFFFFFFFFFFFFFFUL)
-                        Else
-                            Dim b = Encoding.Unicode.GetBytes(v)
-                            W.Write(CULng(b.Length))
-                            If b.Length > 0 Then
-                                W.Write(b.Length)
-                                W.Write(b)
-                            End If
-                            W.Write(0)
+                        W.Write(CULng(b.Length))
+                        If b.Length > 0 Then
+                            W.Write(b.Length)
+                            W.Write(b)
                         End If
-                    ElseIf v Is Nothing Then
-                        W.Write(CUShort(&HFFFF))
+                        W.Write(0)
                     Else
-                        Dim b = Encoding.Unicode.GetBytes(v)
                         W.Write(CUShort(b.Length))
                         W.Write(b)
                     End If
