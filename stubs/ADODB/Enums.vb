@@ -30,7 +30,6 @@ Namespace ADODB
     End Enum
 
     Public Enum SearchDirectionEnum
-        adSearchBackward = -1
         adSearchForward = 1
     End Enum
 

@@ -40,11 +40,11 @@ Namespace ADODB
         Private m_Type As Integer
         Private m_NumericScale As Integer
 
-        Friend Sub New(ByVal rs As Recordset, ByVal ordinal As Integer, ByVal name As String, ByVal sqlType As String, ByVal netType As Type, ByVal scale As Object)
+        Friend Sub New(ByVal rs As Recordset, ByVal ordinal As Integer, ByVal name As String, ByVal sqlType As String, ByVal scale As Object)
             m_Recordset = rs
             m_Ordinal = ordinal
             m_Name = name
-            ' ADO DataTypeEnum numbers of the SQL Server types; other types by their .NET type.
+            ' ADO DataTypeEnum numbers of the SQL Server types.
             Select Case LCase(sqlType)
                 Case "smallint" : m_Type = 2
                 Case "int" : m_Type = 3
@@ -63,19 +63,7 @@ Namespace ADODB
                 Case "nvarchar" : m_Type = 202
                 Case "ntext" : m_Type = 203
                 Case "uniqueidentifier" : m_Type = 72
-                Case Else
-                    Select Case System.Type.GetTypeCode(netType)
-                        Case TypeCode.Int16 : m_Type = 2
-                        Case TypeCode.Int32 : m_Type = 3
-                        Case TypeCode.Single : m_Type = 4
-                        Case TypeCode.Double : m_Type = 5
-                        Case TypeCode.Boolean : m_Type = 11
-                        Case TypeCode.Byte : m_Type = 17
-                        Case TypeCode.Int64 : m_Type = 20
-                        Case TypeCode.Decimal : m_Type = 131
-                        Case TypeCode.DateTime : m_Type = 135
-                        Case Else : m_Type = 202
-                    End Select
+                Case Else : m_Type = 202
             End Select
             If m_Type = 131 AndAlso IsNumeric(scale) Then m_NumericScale = CInt(scale)
             If m_Type = 6 Then m_NumericScale = 4

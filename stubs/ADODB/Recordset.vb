@@ -85,7 +85,7 @@ Namespace ADODB
                         Dim schema As DataTable = rdr.GetSchemaTable()
                         For i As Integer = 0 To rdr.FieldCount - 1
                             tbl.Columns.Add("F" & i, GetType(Object))
-                            flds.Add(New Field(Me, i, rdr.GetName(i), rdr.GetDataTypeName(i), rdr.GetFieldType(i), schema.Rows(i)("NumericScale")))
+                            flds.Add(New Field(Me, i, rdr.GetName(i), rdr.GetDataTypeName(i), schema.Rows(i)("NumericScale")))
                         Next
                         Dim values(rdr.FieldCount - 1) As Object
                         Do While rdr.Read()
@@ -109,8 +109,8 @@ Namespace ADODB
             If Position < Table.Rows.Count Then Position += 1
         End Sub
 
-        ' Criteria "COLUMN = 'value'"; Start 1 searches from the first row. Ends on the first match,
-        ' or past the end (EOF, or BOF searching backward) when there is none.
+        ' Criteria "COLUMN = 'value'", searching forward; Start 1 searches from the first row. Ends on
+        ' the first match, or at EOF when there is none.
         Public Sub Find(ByVal Criteria As String, Optional ByVal SkipRecords As Integer = 0, _
                         Optional ByVal SearchDirection As SearchDirectionEnum = SearchDirectionEnum.adSearchForward, Optional ByVal Start As Object = Nothing)
             Dim eq As Integer = InStr(Criteria, "=")
@@ -120,12 +120,11 @@ Namespace ADODB
                 wanted = Replace(wanted.Substring(1, wanted.Length - 2), "''", "'")
             End If
             If Val(Start) = 1 Then Position = 0
-            Position += SkipRecords * SearchDirection
-            Do While Position >= 0 AndAlso Position < Table.Rows.Count
+            Position += SkipRecords
+            Do While Position < Table.Rows.Count
                 If String.Equals(fld.ToString, wanted, StringComparison.OrdinalIgnoreCase) Then Exit Sub
-                Position += SearchDirection
+                Position += 1
             Loop
-            If SearchDirection = SearchDirectionEnum.adSearchForward Then Position = Table.Rows.Count Else Position = -1
         End Sub
 
         ' Adds an empty row and moves to it; Update inserts the fields set on it.
