@@ -118,7 +118,7 @@ Public Class DateRangeTests
         Using New Modals
             Dim frm As frmSample = OpenReport(501)
             frm.grdReport.Focus()
-            GetType(frmSample).GetMethod("frmSample_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.Control Or Keys.D)})
+            Press(frm, Keys.Control Or Keys.D)
             Assert.Same(frm.FromDTPicker, frm.ActiveControl)
         End Using
     End Sub
@@ -133,11 +133,6 @@ Public Class DateRangeTests
             Assert.Equal("2,3,4 / Total Records : 3", Shown(frm))
             Assert.Empty(oModals.Messages)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub NDays_FollowsTheGregorianLeapYears()
-        Assert.Equal({29, 28, 29, 28}, {NDays(2, 2000), NDays(2, 1900), NDays(2, 2024), NDays(2, 2100)})
     End Sub
 
 End Class

@@ -17,16 +17,15 @@ Public Class DrillDownTests
         Return frm
     End Function
 
-    ''' <summary>A left click on the cell of sColumn in the row of sItem; returns the window it opened.</summary>
+    ''' <summary>A left click on the cell of sColumn in the row of sItem; returns the window it opened, or Nothing.</summary>
     Private Function ClickCell(ByVal frm As frmSample, ByVal sItem As String, ByVal sColumn As String) As frmSample
         Dim oGrid As UltraGrid = frm.grdReport
         Dim oRow As UltraGridRow = oGrid.Rows.Cast(Of UltraGridRow)().First(Function(r) r.Cells("ITEM").Text = sItem)
-        Dim oFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         oGrid.Refresh()
-        Dim rCell As Drawing.Rectangle = GetType(UltraGrid).GetMethod("CellBounds", oFlags).Invoke(oGrid, {oRow, oGrid.DisplayLayout.Bands(0).Columns(sColumn)})
+        Dim rCell As Rectangle = GetType(UltraGrid).GetMethod("CellBounds", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid, {oRow, oGrid.DisplayLayout.Bands(0).Columns(sColumn)})
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, rCell.X + 2, rCell.Y + 2, 0)
-        GetType(UltraGrid).GetMethod("OnMouseDown", oFlags).Invoke(oGrid, {e})
-        GetType(UltraGrid).GetMethod("OnMouseUp", oFlags).Invoke(oGrid, {e})
+        Raise(oGrid, "OnMouseDown", e)
+        Raise(oGrid, "OnMouseUp", e)
         Dim oLast As frmSample = frm.MdiParent.MdiChildren.Last()
         Return If(oLast Is frm, Nothing, oLast)
     End Function

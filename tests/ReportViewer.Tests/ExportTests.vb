@@ -1,22 +1,15 @@
-Imports System.Xml.Linq
-
 ''' <summary>
 ''' The report window's toolbar: Export to Excel, Export to Pdf and Print Preview on report 801 of
 ''' TestData.sql (today's stock moves grouped by store, values totalled per store). The exports
 ''' land in the current directory as 801.xls and 801.pdf. The preview needs a printer (README).
 ''' </summary>
 Public Class ExportTests
-    Implements IDisposable
+    Inherits DatabaseTest
 
-    Private ReadOnly m_Report As frmSample
+    Private ReadOnly m_Report As frmSample = OpenReport(801)
 
-    Public Sub New()
-        TestDatabase.Load()
-        m_Report = OpenReport(801)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseForms()
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         File.Delete("801.xls")
         File.Delete("801.pdf")
     End Sub
@@ -25,12 +18,13 @@ Public Class ExportTests
     Public Sub ExportToExcel_WritesTheCaptionsAndTheRowsAsShown()
         m_Report.tbrExcel.PerformClick()
         Dim ss As XNamespace = "urn:schemas-microsoft-com:office:spreadsheet"
-        Dim oRows = XDocument.Load("801.xls").Descendants(ss + "Row").Select(Function(r) String.Join("|", r.Elements(ss + "Cell").Select(Function(c) c.Value))).ToList()
+        Dim oXls As XDocument = XDocument.Load("801.xls")
+        Dim oRows = oXls.Descendants(ss + "Row").Select(Function(r) String.Join("|", r.Elements(ss + "Cell").Select(Function(c) c.Value))).ToList()
         Assert.Equal({"STORE|MOVE NO|QTY|VALUE",
                       "STORE : North Store (2 items)", "North Store|3|2|40.25", "North Store|1|3|120.5", "Summaries for STORE: North Store", "|||160.75",
                       "STORE : South Store (1 item)", "South Store|2|5|80", "Summaries for STORE: South Store", "|||80.00"}, oRows)
-        Dim oQty As XElement = XDocument.Load("801.xls").Descendants(ss + "Data").First(Function(d) d.Value = "40.25")
-        Assert.Equal("Number", oQty.Attribute(ss + "Type").Value)
+        Dim oValue As XElement = oXls.Descendants(ss + "Data").First(Function(d) d.Value = "40.25")
+        Assert.Equal("Number", oValue.Attribute(ss + "Type").Value)
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-Imports System.Reflection
+Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' The report window's "Show Related Reports", "Add Authorize" and "User Notes": the related
@@ -8,18 +8,6 @@ Public Class RelatedReportsTests
     Inherits DatabaseTest
 
     Private ReadOnly m_Mdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
-
-    ''' <summary>Clicks a Report Settings item of the report and returns the window it opens.</summary>
-    Private Function OpenFrom(Of T As Form)(ByVal oReport As frmSample, ByVal sItem As String) As T
-        oReport.tbrReportSettings.DropDownItems(sItem).PerformClick()
-        Application.DoEvents()
-        Return Application.OpenForms.OfType(Of T)().Last()
-    End Function
-
-    ''' <summary>Raises a control's event as a user's key or double click does.</summary>
-    Private Sub Raise(ByVal oControl As Control, ByVal sOn As String, ByVal e As EventArgs)
-        GetType(Control).GetMethod(sOn, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, {e})
-    End Sub
 
     Private Function Listed(ByVal frm As frmRelateReports) As String()
         Return frm.lstReports.Items.Cast(Of CheckedListItem)().Select(Function(o) CStr(o.Id & " " & o.TextToDisplay)).OrderBy(Function(s) s).ToArray()
@@ -31,14 +19,14 @@ Public Class RelatedReportsTests
 
     <Fact>
     Public Sub ShowRelatedReports_ListsTheLinkedReports()
-        Dim frm = OpenFrom(Of frmRelateReports)(OpenReport(701), "mnuRelatedReports")
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(701).mnuRelatedReports)
         Assert.Equal({"702 Item Sales"}, Listed(frm))
         Assert.True(frm.lstReports.GetItemChecked(0))
     End Sub
 
     <Fact>
     Public Sub DoubleClick_OpensTheRelatedReport()
-        Dim frm = OpenFrom(Of frmRelateReports)(OpenReport(701), "mnuRelatedReports")
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(701).mnuRelatedReports)
         frm.lstReports.SelectedIndex = 0
         Raise(frm.lstReports, "OnDoubleClick", EventArgs.Empty)
         Assert.Single(m_Mdi.MdiChildren.Cast(Of frmSample)(), Function(f) f.ReportID = 702)
@@ -46,21 +34,18 @@ Public Class RelatedReportsTests
 
     <Fact>
     Public Sub DoubleClick_WithNothingSelected_OpensNothing()
-        Dim frm = OpenFrom(Of frmRelateReports)(OpenReport(703), "mnuRelatedReports")
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(703).mnuRelatedReports)
         Raise(frm.lstReports, "OnDoubleClick", EventArgs.Empty)
         Assert.Single(m_Mdi.MdiChildren)
     End Sub
 
     <Fact>
     Public Sub Add_LinksTheReportsPickedInTheLookupBothWays()
-        Dim frm = OpenFrom(Of frmRelateReports)(OpenReport(701), "mnuRelatedReports")
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(701).mnuRelatedReports)
         Dim sOffered As String() = Nothing
         Using oModals As New Modals(Sub(oLov)
-                                        Dim grd = CType(oLov, frmLOV).grdLOV
-                                        sOffered = grd.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) r.Cells(0).Text).ToArray()
-                                        grd.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Single(Function(r) r.Cells(0).Text = "Sales Quantities").Cells("Select").Value = True
-                                        grd.Focus()
-                                        Raise(grd, "OnKeyDown", New KeyEventArgs(Keys.Return))
+                                        sOffered = CType(oLov, frmLOV).grdLOV.Rows.Cast(Of UltraGridRow)().Select(Function(r) r.Cells(0).Text).ToArray()
+                                        Tick(oLov, "Sales Quantities")
                                     End Sub)
             frm.cmdAdd.PerformClick()
             Assert.Empty(oModals.Messages)
@@ -73,9 +58,9 @@ Public Class RelatedReportsTests
 
     <Fact>
     Public Sub Delete_UnlinksBothWays()
-        Dim frm = OpenFrom(Of frmRelateReports)(OpenReport(702), "mnuRelatedReports")
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(702).mnuRelatedReports)
         frm.lstReports.SelectedIndex = 0
-        Raise(frm.lstReports, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+        Press(frm.lstReports, Keys.Delete)
         Assert.Empty(Listed(frm))
         Assert.Equal(0L, Links())
     End Sub
@@ -88,13 +73,13 @@ Public Class RelatedReportsTests
     End Sub
 
     Private Function Shown(ByVal frm As frmAuthorize, ByVal sKindColumn As String) As String()
-        Return frm.grdAuthorize.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) r.Cells("Description").Text & "/" & r.Cells(sKindColumn).Text).OrderBy(Function(s) s).ToArray()
+        Return frm.grdAuthorize.Rows.Cast(Of UltraGridRow)().Select(Function(r) r.Cells("Description").Text & "/" & r.Cells(sKindColumn).Text).OrderBy(Function(s) s).ToArray()
     End Function
 
     <Fact>
     Public Sub AddAuthorize_AddsEditsAndShowsNotesAgain()
         Dim oReport As frmSample = OpenReport(701)
-        Dim frm = OpenFrom(Of frmAuthorize)(oReport, "mnuAuthorize")
+        Dim frm = Opened(Of frmAuthorize)(oReport.mnuAuthorize)
         Using oModals As New Modals
             SaveNote(frm, "Checked by accounts", "Left")
             SaveNote(frm, "Signed", "Right")
@@ -105,14 +90,14 @@ Public Class RelatedReportsTests
             Assert.Empty(oModals.Messages)
         End Using
         frm.Close()
-        frm = OpenFrom(Of frmAuthorize)(oReport, "mnuAuthorize")
+        frm = Opened(Of frmAuthorize)(oReport.mnuAuthorize)
         Assert.Equal({"Checked by audit/Center", "Signed/Right"}, Shown(frm, "Alignment"))
     End Sub
 
     <Fact>
     Public Sub UserNotes_AddsEditsAndShowsNotesAgain()
         Dim oReport As frmSample = OpenReport(702)
-        Dim frm = OpenFrom(Of frmAuthorize)(oReport, "mnuUserNote")
+        Dim frm = Opened(Of frmAuthorize)(oReport.mnuUserNote)
         Using oModals As New Modals
             SaveNote(frm, "Add a total", "Suggestion")
             SaveNote(frm, "Slow", "Observation")
@@ -123,20 +108,20 @@ Public Class RelatedReportsTests
             Assert.Empty(oModals.Messages)
         End Using
         frm.Close()
-        frm = OpenFrom(Of frmAuthorize)(oReport, "mnuUserNote")
+        frm = Opened(Of frmAuthorize)(oReport.mnuUserNote)
         Assert.Equal({"Add a total/Suggestion", "Fix dates/Actionable", "Slow on Mondays/Observation"}, Shown(frm, "Kind"))
     End Sub
 
     <Fact>
     Public Sub ArrowKeys_LoadTheRowMovedTo()
-        Dim frm = OpenFrom(Of frmAuthorize)(OpenReport(703), "mnuUserNote")
+        Dim frm = Opened(Of frmAuthorize)(OpenReport(703).mnuUserNote)
         Using oModals As New Modals
             SaveNote(frm, "First", "Suggestion")
             SaveNote(frm, "Second", "Observation")
             frm.grdAuthorize.Focus()
             frm.grdAuthorize.ActiveRow = frm.grdAuthorize.Rows(0)
             For Each k As Keys In {Keys.Down, Keys.Up}
-                Raise(frm.grdAuthorize, "OnKeyDown", New KeyEventArgs(k))
+                Press(frm.grdAuthorize, k)
                 Raise(frm.grdAuthorize, "OnKeyUp", New KeyEventArgs(k))
                 Assert.Equal(frm.grdAuthorize.ActiveRow.Cells("Description").Text, frm.txtNotes.Text)
             Next

@@ -5,29 +5,16 @@ Imports Infragistics.Win.UltraWinGrid
 ''' switches, and the frmCommon editors that write med_report_field and apply to the open grid.
 ''' </summary>
 Public Class ReportSettingsTests
-    Implements IDisposable
-
-    Public Sub New()
-        TestDatabase.Load()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseForms()
-    End Sub
-
-    Private Function OpenReport() As frmSample
-        Return TestDatabase.OpenReport(601)
-    End Function
+    Inherits DatabaseTest
 
     Private Function Reopen(ByVal frm As frmSample) As frmSample
         frm.Close()
-        Return OpenReport()
+        Return OpenReport(601)
     End Function
 
     ''' <summary>Opens the editor of a menu item, sets each field's cell as the user does, presses Ok.</summary>
     Private Sub Edit(ByVal oItem As ToolStripMenuItem, ByVal sColumn As String, ByVal ParamArray aFieldValues() As Object)
-        oItem.PerformClick()
-        Dim frm As frmCommon = Application.OpenForms.OfType(Of frmCommon)().Last()
+        Dim frm As frmCommon = Opened(Of frmCommon)(oItem)
         For i As Integer = 0 To aFieldValues.Length - 1 Step 2
             For Each oRow As UltraGridRow In frm.grdRemove.Rows
                 If oRow.Cells("Fields").Text = aFieldValues(i) Then
@@ -68,7 +55,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub AllowColumnFilters_ShowsHeaderIcons()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         frm.mnuColumnFilter.PerformClick()
         Dim oOverride As UltraGridOverride = frm.grdReport.DisplayLayout.Override
         Assert.Equal(Infragistics.Win.DefaultableBoolean.True, oOverride.AllowRowFiltering)
@@ -79,7 +66,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub AllowRowFilters_HidesRowsLeftOut_AndClearsColumnFilters()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         frm.mnuColumnFilter.PerformClick()
         frm.mnuRowFilter.PerformClick()
         Assert.False(frm.mnuColumnFilter.Checked)
@@ -92,7 +79,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub CustomFilter_FiltersTheGrid_OnlyColouringRowsUntilRowFiltersAreAllowed()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Using FilterAmountOver50()
             frm.CustomFilterToolStripMenuItem.PerformClick()
         End Using
@@ -104,7 +91,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub HideGroups_ShowsAndHidesTheGroupByBox()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Assert.True(frm.mnuGroupby.Checked)
         Assert.True(frm.grdReport.DisplayLayout.GroupByBox.Hidden)
         frm.mnuGroupby.PerformClick()
@@ -113,7 +100,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub HideSerialNo_TickedHidesTheNumbers()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Assert.False(frm.HideSerialNoToolStripMenuItem.Checked)
         Assert.Equal(Infragistics.Win.DefaultableBoolean.True, frm.grdReport.DisplayLayout.Override.RowSelectors)
         frm.HideSerialNoToolStripMenuItem.PerformClick()
@@ -123,7 +110,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub FreezeOptions_FixesTheHeaders()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         frm.FreezeOptionsToolStripMenuItem.PerformClick()
         Assert.True(frm.grdReport.DisplayLayout.UseFixedHeaders)
     End Sub
@@ -131,7 +118,7 @@ Public Class ReportSettingsTests
     <Fact>
     Public Sub EnableFullScreen_FitsColumns_AndItsTickFollowsTheReport()
         Scalar("update med_report_base set Mrb_Report_FullScreenRpt = 1 where mrb_id = 601")
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Assert.True(frm.mnuEnableFullScreen.Checked)
         Assert.Equal(AutoFitStyle.ResizeAllColumns, frm.grdReport.DisplayLayout.AutoFitStyle)
         frm.mnuEnableFullScreen.PerformClick()
@@ -140,7 +127,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ShowOnlyGroupTotal_MovesTotalsBetweenGroupFootersAndTheBottom()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Assert.True(frm.ShowOnlyGroupTotalToolStripMenuItem.Checked)
         Assert.Equal(SummaryDisplayAreas.GroupByRowsFooter, frm.grdReport.DisplayLayout.Override.SummaryDisplayArea)
         frm.ShowOnlyGroupTotalToolStripMenuItem.PerformClick()
@@ -149,18 +136,18 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ShowReportQuery_ShowsTheSql_EscHidesIt()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         frm.ShowReportQueryToolStripMenuItem.PerformClick()
         Assert.True(frm.grpQuery.Visible)
         Assert.Contains("FROM SALES S", frm.txtQuery.Text)
-        GetType(frmSample).GetMethod("frmSample_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.Escape)})
+        Press(frm, Keys.Escape)
         Assert.False(frm.grpQuery.Visible)
         Assert.False(frm.IsDisposed)
     End Sub
 
     <Fact>
     Public Sub FieldFormatters_FormatDatesAndDecimals()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.FieldFormattersToolStripMenuItem, "Formats", "Sale Date", "MMM(yy)", "Qty", 1)
         Assert.Equal("Dec(25)", Shown(frm, "SALE DATE")(0))
         Assert.Equal("2.0", Shown(frm, "QTY")(0))
@@ -171,14 +158,14 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub FieldFormatters_WithNoDateFormatChosen_KeepTheDateFormat()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.FieldFormattersToolStripMenuItem, "Formats")
         Assert.Equal("20/12/2025", Shown(frm, "SALE DATE")(0))
     End Sub
 
     <Fact>
     Public Sub AverageColumns_AddAnAverage()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.AverageColumnsToolStripMenuItem, "Need Avg", "Qty", True)
         Assert.Equal("Avg : {0:}", frm.grdReport.DisplayLayout.Bands(0).Summaries("Avg_2").DisplayFormat)
         Assert.Equal(1, Saved("mrf_average", "Qty"))
@@ -187,7 +174,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub CashDenominations_DivideTheChosenColumn_AndLeaveTheOthers()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.CashDenominationsToolStripMenuItem, "Denoms", "Amount", 10)
         Assert.Equal("10.00", Shown(frm, "AMOUNT")(0))
         Assert.Equal("2", Shown(frm, "QTY")(0))
@@ -199,7 +186,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ShowTotal_AddsAndRemovesSums_OfDenominatedFieldsToo_PassingOverFieldsNotInTheGrid()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Using oModals As New Modals
             Edit(frm.ShowTotalToolStripMenuItem, "Total", "Qty", True, "Value in Ths", False, "Sale No", True)
             Assert.Empty(oModals.Messages)
@@ -216,7 +203,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ShowGroupTotal_AddsTheGrandTotal_PassingOverFieldsWithoutASum()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.ShowGroupTotalToolStripMenuItem, "Group Total", "Amount", True)
         Dim eBoth As SummaryDisplayAreas = SummaryDisplayAreas.Bottom Or SummaryDisplayAreas.GroupByRowsFooter
         Assert.Equal(eBoth, frm.grdReport.DisplayLayout.Bands(0).Summaries("Summary_3").SummaryDisplayArea)
@@ -226,7 +213,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ChangeColumnName_RenamesTheHeader()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.ChangeColumnNameToolStripMenuItem, "Change Caption", "Qty", "Units")
         Assert.Equal("UNITS", frm.grdReport.DisplayLayout.Bands(0).Columns("QTY").Header.Caption)
         Assert.Equal("Units", Saved("mrf_title_default", "Qty"))
@@ -235,7 +222,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub HideGroupTotal_KeepsTotalsOutOfGroupFooters()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.HideGroupTotalToolStripMenuItem, "Hide", "Item", True)
         Assert.Equal(SummaryDisplayAreas.Bottom, frm.grdReport.DisplayLayout.Override.SummaryDisplayArea)
         Assert.Equal(1, Saved("mrf_grptot_not", "Item"))
@@ -244,7 +231,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub LovCustomizer_ReloadsTheFilterGrid()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Assert.Equal(1, frm.grdFilter.Rows.Count)
         Edit(frm.LOVCustomizerToolStripMenuItem, "Load Lov", "Item Code", False)
         Assert.Equal(0, frm.grdFilter.Rows.Count)
@@ -254,7 +241,7 @@ Public Class ReportSettingsTests
 
     <Fact>
     Public Sub ContributionPercentage_AddsAShareColumn_AndTakesItAway()
-        Dim frm As frmSample = OpenReport()
+        Dim frm As frmSample = OpenReport(601)
         Edit(frm.ContributionPercentageToolStripMenuItem, "Contribution", "Amount", True)
         Assert.Equal(23.49, Math.Round(CDbl(Shown(frm, "AMOUNT_Cont %")(0)), 2))
         Assert.Equal(1, Saved("mrf_cont_perc", "Amount"))

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
@@ -9,22 +8,10 @@ Imports Infragistics.Win.UltraWinGrid
 Public Class ReportWindowTests
     Inherits DatabaseTest
 
-    ''' <summary>A key as the control gets it (a form with KeyPreview gets its children's keys first).</summary>
-    Private Shared Sub Press(ByVal oControl As Control, ByVal eKey As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, {New KeyEventArgs(eKey)})
-    End Sub
-
-    ''' <summary>Enter on the filter row; the lookup ticks the rows named (Space) and returns them (Enter).</summary>
-    Private Shared Function Pick(ByVal frm As frmSample, ByVal iRow As Integer, ParamArray sNames() As String) As List(Of String)
-        Using oModals As New Modals(Sub(f)
-                                        Dim oGrid As UltraGrid = CType(f, frmLOV).grdLOV
-                                        For Each oRow As UltraGridRow In oGrid.Rows
-                                            oGrid.ActiveRow = oRow
-                                            If sNames.Contains(oRow.Cells(0).Text) Then Press(oGrid, Keys.Space)
-                                        Next
-                                        Press(oGrid, Keys.Enter)
-                                    End Sub)
-            frm.grdFilter.ActiveRow = frm.grdFilter.Rows(iRow)
+    ''' <summary>Enter on the filter row; in the lookup it opens, ticks the rows named and returns them; the messages shown.</summary>
+    Private Shared Function Pick(ByVal frm As frmSample, ParamArray sNames() As String) As List(Of String)
+        Using oModals As New Modals(Sub(f) Tick(f, sNames))
+            frm.grdFilter.ActiveRow = frm.grdFilter.Rows(0)
             Press(frm.grdFilter, Keys.Enter)
             Return oModals.Messages
         End Using
@@ -72,7 +59,7 @@ Public Class ReportWindowTests
                              oGrid.ActiveRow = oGrid.Rows(0)
                              Press(oGrid, Keys.Space)
                              oGrid.ActiveRow = oGrid.Rows(2)
-                             GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oGrid, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+                             Raise(oGrid, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
                              Press(oGrid, Keys.Enter)
                          End Sub)
             Press(frm.grdFilter, Keys.Enter)
@@ -83,7 +70,7 @@ Public Class ReportWindowTests
         Press(frm.grdFilter, Keys.Delete)
         Assert.Equal("|", Filter(frm))
 
-        Using New Modals(Sub(f) GetType(Form).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyPressEventArgs(Chr(27))}))
+        Using New Modals(Sub(f) Raise(f, "OnKeyPress", New KeyPressEventArgs(Chr(27))))
             Press(frm.grdFilter, Keys.Enter)
         End Using
         Assert.Equal("|", Filter(frm))
@@ -92,13 +79,13 @@ Public Class ReportWindowTests
     <Fact>
     Public Sub ApplyAndF2_RunTheReportAgainWithTheChosenKeys()
         Dim frm As frmSample = OpenReport(201)
-        Pick(frm, 0, "Bharat Stores")
+        Pick(frm, "Bharat Stores")
         frm.btnApply.PerformClick()
         Assert.Equal("Bharat Stores:7.25", Shown(frm))
         Assert.Equal("Total Records : 1", frm.stsbarRecords.Text)
 
         Press(frm.grdFilter, Keys.Delete)
-        Pick(frm, 0, "Crown Mart")
+        Pick(frm, "Crown Mart")
         Press(frm, Keys.F2)
         Assert.Equal(0, frm.grdReport.Rows.Count)
         Assert.Equal("Total Records : 0", frm.stsbarRecords.Text)
@@ -107,8 +94,8 @@ Public Class ReportWindowTests
     <Fact>
     Public Sub CtrlF5_LoadsTheReportAgain()
         Dim frm As frmSample = OpenReport(201)
-        Pick(frm, 0, "Bharat Stores")
-        TestDatabase.Scalar("INSERT INTO ORDER_BOOK VALUES (6, 'P3', 'Crown Mart', CAST(getdate() AS date), 1, 500.00) SELECT 1")
+        Pick(frm, "Bharat Stores")
+        Scalar("INSERT INTO ORDER_BOOK VALUES (6, 'P3', 'Crown Mart', CAST(getdate() AS date), 1, 500.00)")
         Using oModals As New Modals
             Press(frm, Keys.Control Or Keys.F5)
             Assert.Empty(oModals.Messages)
@@ -128,7 +115,7 @@ Public Class ReportWindowTests
         Assert.True(frm.IsDisposed)
         Dim sSaved As New List(Of String)
         For Each sColumn As String In {"O.PARTY_NAME", "O.ORDER_DATE", "O.ORDER_NO", "O.QTY", "O.AMOUNT"}
-            sSaved.Add(TestDatabase.Scalar("SELECT " & "mrf_column + ' ' + str(mrf_width) + str(mrf_hide) + str(mrf_group) FROM med_report_field WHERE mrf_report_id = 201 AND mrf_column = '" & sColumn & "'"))
+            sSaved.Add(Scalar("SELECT mrf_column + ' ' + str(mrf_width) + str(mrf_hide) + str(mrf_group) FROM med_report_field WHERE mrf_report_id = 201 AND mrf_column = '" & sColumn & "'"))
         Next
         Assert.Equal({"O.PARTY_NAME 20 0 1", "O.ORDER_DATE 14 0 1", "O.ORDER_NO 8 1 0", "O.QTY 6 1 0", "O.AMOUNT 20 0 0"}, sSaved.Select(Function(s) Text.RegularExpressions.Regex.Replace(s, " +", " ")))
     End Sub
@@ -136,24 +123,24 @@ Public Class ReportWindowTests
     <Fact>
     Public Sub FailedOrEmptyLookup_LeavesTheRowEmpty()
         Dim frm As frmSample = OpenReport(201)
-        Pick(frm, 0, "Asha Traders")
-        TestDatabase.Scalar("UPDATE med_report_field SET mrf_tabName = 'NO_SUCH_TABLE' WHERE mrf_report_id = 201 AND mrf_filter = 1 SELECT 1")
+        Pick(frm, "Asha Traders")
+        Scalar("UPDATE med_report_field SET mrf_tabName = 'NO_SUCH_TABLE' WHERE mrf_report_id = 201 AND mrf_filter = 1")
         Press(frm, Keys.Control Or Keys.F5)
-        Assert.Single(Pick(frm, 0))
+        Assert.Single(Pick(frm))
         Assert.Equal("|", Filter(frm))
 
-        TestDatabase.Scalar("UPDATE med_report_field SET mrf_tabName = 'PARTY', mrf_wherekeyfield = 'WHERE PARTY_CODE = ''none''' WHERE mrf_report_id = 201 AND mrf_filter = 1 SELECT 1")
+        Scalar("UPDATE med_report_field SET mrf_tabName = 'PARTY', mrf_wherekeyfield = 'WHERE PARTY_CODE = ''none''' WHERE mrf_report_id = 201 AND mrf_filter = 1")
         Press(frm, Keys.Control Or Keys.F5)
-        Assert.Equal({"No Records available"}, Pick(frm, 0))
+        Assert.Equal({"No Records available"}, Pick(frm))
         Assert.Equal("|", Filter(frm))
     End Sub
 
     <Fact>
     Public Sub ReportQuery_FieldList_TakesSelectedFieldsInPositionOrderWithDenominationAliases()
         Assert.StartsWith("SELECT O.PARTY_NAME [PARTY] , O.ORDER_DATE [ORDER DATE] , O.ORDER_NO [ORDER NO] , O.QTY [QTY] , O.AMOUNT/1000 [AMOUNT IN THS]  FROM ORDER_BOOK O ", OpenReport(201).txtQuery.Text)
-        TestDatabase.Scalar("UPDATE med_report_field SET mrf_position = 7 - mrf_position, mrf_title_default = '' WHERE mrf_report_id = 201 " &
-                            "UPDATE med_report_field SET mrf_selected_field = 0 WHERE mrf_column = 'O.QTY' " &
-                            "UPDATE med_report_field SET mrf_column_removed = 1 WHERE mrf_column = 'O.ORDER_NO' SELECT 1")
+        Scalar("UPDATE med_report_field SET mrf_position = 7 - mrf_position, mrf_title_default = '' WHERE mrf_report_id = 201 " &
+               "UPDATE med_report_field SET mrf_selected_field = 0 WHERE mrf_column = 'O.QTY' " &
+               "UPDATE med_report_field SET mrf_column_removed = 1 WHERE mrf_column = 'O.ORDER_NO'")
         Assert.StartsWith("SELECT O.AMOUNT/1000 [AMOUNT IN THS] , O.ORDER_DATE [ORDER DATE] , O.PARTY_NAME [PARTY]  FROM ORDER_BOOK O ", OpenReport(201).txtQuery.Text)
     End Sub
 
@@ -162,7 +149,7 @@ Public Class ReportWindowTests
         Dim frm As frmSample = OpenReport(201)
         Dim sToday As String = UCase(Format(Today, "dd-MMM-yyyy"))
         Assert.Contains(" FROM ORDER_BOOK O  WHERE O.QTY > 0 AND O.ORDER_DATE BETWEEN '" & sToday & "' AND '" & sToday & "' ", frm.txtQuery.Text)
-        Pick(frm, 0, "Asha Traders", "Crown Mart")
+        Pick(frm, "Asha Traders", "Crown Mart")
         frm.rbtnDontApply.Checked = True
         frm.btnApply.PerformClick()
         Assert.Contains(" FROM ORDER_BOOK O  WHERE O.PARTY_CODE IN ('P1','P3') AND O.QTY > 0   ORDER BY ", frm.txtQuery.Text)
@@ -172,9 +159,9 @@ Public Class ReportWindowTests
     <Fact>
     Public Sub ReportQuery_GroupAndOrder_FollowTheFieldsGroupByAndOrderBy()
         Assert.Equal("SELECT S.ITEM_NAME [ITEM] , SUM(S.AMOUNT) [AMOUNT]  FROM SALES S  GROUP BY S.ITEM_NAME  ORDER BY S.ITEM_NAME", OpenReport(103).txtQuery.Text)
-        TestDatabase.Scalar("UPDATE med_report_base SET mrb_Asc_desc = 1 WHERE mrb_id = 201 " &
-                            "UPDATE med_report_field SET mrf_orderby = 2 WHERE mrf_column = 'O.PARTY_NAME' " &
-                            "UPDATE med_report_field SET mrf_orderby = 1, mrf_selected_field = 0 WHERE mrf_column = 'O.QTY' SELECT 1")
+        Scalar("UPDATE med_report_base SET mrb_Asc_desc = 1 WHERE mrb_id = 201 " &
+               "UPDATE med_report_field SET mrf_orderby = 2 WHERE mrf_column = 'O.PARTY_NAME' " &
+               "UPDATE med_report_field SET mrf_orderby = 1, mrf_selected_field = 0 WHERE mrf_column = 'O.QTY'")
         Assert.EndsWith(" ORDER BY O.ORDER_DATE, O.PARTY_NAME DESC", OpenReport(201).txtQuery.Text)
     End Sub
 

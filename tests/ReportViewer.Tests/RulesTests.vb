@@ -4,37 +4,15 @@
 Public Class RulesTests
 
     <Fact>
-    Public Sub NDays_GivesDaysOfTheMonth()
-        Assert.Equal(31, NDays(1, 2023))
-        Assert.Equal(30, NDays(4, 2023))
-        Assert.Equal(29, NDays(2, 2024))
-        Assert.Equal(28, NDays(2, 2023))
-        Assert.Equal(31, NDays(0, 2023))
-        Assert.Equal(0, NDays(13, 2023))
-    End Sub
-
-    <Fact>
-    Public Sub Fnrepeat_GivesOneDashLessThanAsked()
-        Assert.Equal("----", fnrepeat(5))
-        Assert.Null(fnrepeat(1))
+    Public Sub NDays_GivesDaysOfTheMonth_InGregorianLeapYears()
+        Assert.Equal({31, 30, 31, 0}, {NDays(1, 2023), NDays(4, 2023), NDays(0, 2023), NDays(13, 2023)})
+        Assert.Equal({29, 28, 29, 28}, {NDays(2, 2000), NDays(2, 1900), NDays(2, 2024), NDays(2, 2100)})
     End Sub
 
     <Fact>
     Public Sub Checknull_ReplacesOnlyDBNull()
         Assert.Equal("x", checknull(DBNull.Value, "x"))
         Assert.Equal(0, checknull(0, "x"))
-    End Sub
-
-    <Fact>
-    Public Sub Heading_SplitsTitlesAndWidths()
-        Dim rep As New RepMod
-        Dim sFile As String = "heading_test.txt"
-        rep.Generate_Textfilename(sFile)
-        rep.Heading("Party Name_30;Amount_12")
-        rep.ClosePrint()
-        Assert.Equal(2, rep.Ncols)
-        Dim sLine As String = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(GetType(RepMod).Assembly.Location), sFile))(0)
-        Assert.Equal(Space(4) & "Sno.  " & Space(2) & "Party Name" & Space(22) & "Amount" & Space(8), sLine)
     End Sub
 
     <Fact>

@@ -1,3 +1,5 @@
+Imports Infragistics.Win.UltraWinGrid
+
 ''' <summary>
 ''' The report grid's column header menu (sort, remove sort, find) and switching between report
 ''' windows from the main window's menu strip. Report 1101 lists the sales rows as they are:
@@ -6,18 +8,14 @@
 Public Class SortFindTests
     Inherits DatabaseTest
 
-    Private Shared Sub RaiseMouseDown(ByVal oControl As Control, ByVal oArgs As MouseEventArgs)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oControl, {oArgs})
-    End Sub
-
     ''' <summary>Right-clicks the header of a column of the report grid, as the user does.</summary>
     Private Sub RightClickHeader(ByVal oReport As frmSample, ByVal sKey As String)
         Dim oGrid = oReport.grdReport
         For x As Integer = 1 To oGrid.Width - 1 Step 4
             For y As Integer = 1 To 60 Step 3
-                Dim oHeader = TryCast(oGrid.DisplayLayout.UIElement.ElementFromPoint(New Point(x, y)), Infragistics.Win.UltraWinGrid.HeaderUIElement)
+                Dim oHeader = TryCast(oGrid.DisplayLayout.UIElement.ElementFromPoint(New Point(x, y)), HeaderUIElement)
                 If oHeader IsNot Nothing AndAlso oHeader.SelectableItem.Column.Key = sKey Then
-                    RaiseMouseDown(oGrid, New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
+                    Raise(oGrid, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
                     Return
                 End If
             Next
@@ -26,7 +24,7 @@ Public Class SortFindTests
     End Sub
 
     Private Function Column(ByVal oReport As frmSample, ByVal sKey As String) As String()
-        Return oReport.grdReport.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells(sKey).Text)).ToArray()
+        Return oReport.grdReport.Rows.Cast(Of UltraGridRow)().Select(Function(r) CStr(r.Cells(sKey).Text)).ToArray()
     End Function
 
     <Fact>
@@ -47,8 +45,7 @@ Public Class SortFindTests
     ''' <summary>Find over the right-clicked ITEM column; the index of the row it made active.</summary>
     Private Function Find(ByVal oReport As frmSample, ByVal sText As String, ByVal iDirection As Integer, ByVal iContent As Integer, Optional ByVal bMatchCase As Boolean = False) As Integer
         RightClickHeader(oReport, "ITEM")
-        oReport.mnuFind.PerformClick()
-        Dim oFind As frmSearchInfo = Application.OpenForms.OfType(Of frmSearchInfo)().Single()
+        Dim oFind As frmSearchInfo = Opened(Of frmSearchInfo)(oReport.mnuFind)
         Assert.Equal("ITEM", oFind.cmbLookIn.Text)
         oFind.txtSearch.Text = sText
         oFind.cmbDirection.SelectedIndex = iDirection
@@ -63,11 +60,11 @@ Public Class SortFindTests
         Dim oReport As frmSample = OpenReport(1101)
         oReport.grdReport.ActiveRow = oReport.grdReport.Rows(0)
         Using New Modals
-        Assert.Equal(1, Find(oReport, "nan", frmSample.SearchDirectionEnum.Down, frmSample.SearchContentEnum.AnyPartOfField))
-        Assert.Equal(4, Find(oReport, "banana", frmSample.SearchDirectionEnum.Down, frmSample.SearchContentEnum.WholeField))
-        Assert.Equal(2, Find(oReport, "app", frmSample.SearchDirectionEnum.Up, frmSample.SearchContentEnum.StartOfField))
-        Assert.Equal(3, Find(oReport, "err", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.AnyPartOfField))
-        Assert.Equal(0, Find(oReport, "Apple", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.WholeField, True))
+            Assert.Equal(1, Find(oReport, "nan", frmSample.SearchDirectionEnum.Down, frmSample.SearchContentEnum.AnyPartOfField))
+            Assert.Equal(4, Find(oReport, "banana", frmSample.SearchDirectionEnum.Down, frmSample.SearchContentEnum.WholeField))
+            Assert.Equal(2, Find(oReport, "app", frmSample.SearchDirectionEnum.Up, frmSample.SearchContentEnum.StartOfField))
+            Assert.Equal(3, Find(oReport, "err", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.AnyPartOfField))
+            Assert.Equal(0, Find(oReport, "Apple", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.WholeField, True))
         End Using
     End Sub
 
@@ -90,14 +87,14 @@ Public Class SortFindTests
             Try
                 Dim oFirst As frmSample = OpenReport(1101)
                 Dim oSecond As frmSample = OpenReport(103)
-                Dim oMdi As MdiFrm = Global.ReportViewer.My.MyProject.Forms.MdiFrm
+                Dim oMdi As MdiFrm = oFirst.MdiParent
                 Dim dUntil As Date = Now.AddSeconds(10)
                 While Form.ActiveForm Is Nothing AndAlso Now < dUntil
                     oMdi.Activate()
                     Application.DoEvents()
                     Threading.Thread.Sleep(50)
                 End While
-                RaiseMouseDown(oMdi.mnuStrip, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                Raise(oMdi.mnuStrip, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                 Dim oItems = oMdi.ContextMenu.MenuItems.Cast(Of MenuItem)().ToList()
                 Assert.Equal({oFirst.Text, oSecond.Text}, oItems.Select(Function(m) m.Text))
                 oItems(0).PerformClick()

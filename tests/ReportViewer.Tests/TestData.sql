@@ -1,16 +1,9 @@
--- Test database content: a sales table of its own, a menu and two reports over it.
+-- Test database content: a sales table of its own, a menu, and the reports the test classes open.
 IF EXISTS (SELECT name FROM sysobjects WHERE name = 'SALES') DROP TABLE SALES
-GO
-IF EXISTS (SELECT name FROM sysobjects WHERE name = 'ITEMS') DROP TABLE ITEMS
-GO
-CREATE TABLE ITEMS (ITEM_CODE varchar(10) NOT NULL, ITEM_NAME varchar(50) NOT NULL)
 GO
 CREATE TABLE SALES (SALE_ID int NOT NULL, ITEM_CODE varchar(10) NOT NULL, ITEM_NAME varchar(50) NOT NULL,
     SALE_DATE datetime NOT NULL, QTY int NOT NULL, AMOUNT decimal(12,2) NOT NULL)
 GO
-INSERT INTO ITEMS VALUES ('A1', 'Apple')
-INSERT INTO ITEMS VALUES ('B2', 'Banana')
-INSERT INTO ITEMS VALUES ('C3', 'Cherry')
 INSERT INTO SALES VALUES (1, 'A1', 'Apple', '2025-12-20', 2, 100.00)
 INSERT INTO SALES VALUES (2, 'B2', 'Banana', '2025-12-31', 1, 40.50)
 INSERT INTO SALES VALUES (3, 'A1', 'Apple', '2026-01-05', 3, 150.00)
@@ -45,14 +38,6 @@ INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, m
 GO
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_group, mrf_selected_field)
     VALUES (101, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 0, 1, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
-    VALUES (101, 'S.SALE_DATE', 'Sale Date', 'Sale Date', 'D', 2, 15, 1, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
-    VALUES (101, 'S.QTY', 'Qty', 'Qty', 'N', 3, 10, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field, mrf_numeric_field)
-    VALUES (101, 'S.AMOUNT', 'Amount', 'Amount', 'N', 4, 12, 1, 1, 2)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
-    VALUES (101, 'S.ITEM_CODE', 'Item Code', 'Item Code', 'T', 5, 1, 'ITEM_NAME', 'ITEM_CODE', 'ITEMS', '', 'Item,Code,')
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_groupby, mrf_selected_field)
     VALUES (103, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1, 1, 1)
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_total, mrf_selected_field)
@@ -74,8 +59,6 @@ INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, m
     VALUES (502, 'Sales by Time', 0, 'FROM SALES S', '', 'S.SALE_DATE', 1, 0, 0, 0)
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
     VALUES (501, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_selected_field)
-    VALUES (501, 'S.SALE_DATE', 'Sale Date', 'Sale Date', 'D', 2, 1)
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_orderby, mrf_selected_field)
     VALUES (502, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 1, 1)
 -- Report 1101: the sales rows as they are, for sort, find and window switching.
@@ -85,7 +68,7 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
     VALUES (1101, 'S.ITEM_NAME', 'Item', 'Item', 'T', 1, 20, 1)
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
     VALUES (1101, 'S.QTY', 'Qty', 'Qty', 'N', 2, 10, 1)
--- Related reports and notes (issue 7): three reports, 701 and 702 linked both ways.
+-- Related reports and notes (reports 7xx): three reports, 701 and 702 linked both ways.
 INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
     VALUES (701, 'Daily Sales', 1, 'FROM SALES S', '', 0, 0, 0)
 INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
@@ -114,10 +97,6 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
     VALUES (901, 'SUM(S.AMOUNT)', 'Amount', 'Amount', 'N', 2, 12, 1, 'ReportId=902&Sales Lines&ITEM=$(S.ITEM_NAME)&FROMDATE=$(FROMDATE)&TODATE=$(TODATE)')
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_orderby, mrf_selected_field)
     VALUES (902, 'S.SALE_ID', 'Sale', 'Sale', 'N', 1, 8, 1, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
-    VALUES (902, 'S.ITEM_NAME', 'Item', 'Item', 'T', 2, 20, 1)
-INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
-    VALUES (902, 'S.AMOUNT', 'Amount', 'Amount', 'N', 3, 12, 1)
 GO
 -- Report 801 (export and print preview tests): stock moves of today, grouped by store, value totalled.
 IF EXISTS (SELECT name FROM sysobjects WHERE name = 'STOCK_MOVE') DROP TABLE STOCK_MOVE
@@ -190,5 +169,5 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_selected_field)
     VALUES (601, 'S.SALE_ID', 'Sale No', 'Sale No', 'N', 6, 0)
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
-    VALUES (601, 'S.ITEM_CODE', 'Item Code', 'Item Code', 'T', 7, 1, 'ITEM_NAME', 'ITEM_CODE', 'ITEMS', '', 'Item,Code,')
+    VALUES (601, 'S.ITEM_CODE', 'Item Code', 'Item Code', 'T', 7, 1, 'ITEM_NAME', 'ITEM_CODE', 'SALES', '', 'Item,Code,')
 GO

@@ -4,6 +4,7 @@
 ''' The test database on the SQL Server stand-in (schema loaded by .ci/run, as README says). The
 ''' server and database come from RV_TEST_SERVER and RV_TEST_DATABASE, by default this machine and
 ''' rvtest. Load sets ConStr as the login form does, reloads TestData.sql and connects the program.
+''' It also holds the user's actions the test classes share: opening a report, menu clicks, keys, mouse.
 ''' </summary>
 Public Module TestDatabase
 
@@ -37,6 +38,32 @@ Public Module TestDatabase
         Application.DoEvents()
         Return oMdi.MdiChildren.Last()
     End Function
+
+    ''' <summary>Clicks a menu item and returns the window of type T it opened.</summary>
+    Public Function Opened(Of T As Form)(ByVal oItem As ToolStripItem) As T
+        oItem.PerformClick()
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Raises a control's event as a user's key or mouse does; sOn names its On method (OnKeyDown, OnMouseDown, ...).</summary>
+    Public Sub Raise(ByVal oControl As Control, ByVal sOn As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oControl, {e})
+    End Sub
+
+    ''' <summary>A key pressed on the control (keys for a form's KeyDown handler are pressed on the form).</summary>
+    Public Sub Press(ByVal oControl As Control, ByVal eKey As Keys)
+        Raise(oControl, "OnKeyDown", New KeyEventArgs(eKey))
+    End Sub
+
+    ''' <summary>In the lookup (frmLOV), ticks the rows named in their first cell (Space) and returns them (Enter).</summary>
+    Public Sub Tick(ByVal oLov As frmLOV, ByVal ParamArray sNames() As String)
+        For Each oRow As Infragistics.Win.UltraWinGrid.UltraGridRow In oLov.grdLOV.Rows
+            oLov.grdLOV.ActiveRow = oRow
+            If sNames.Contains(oRow.Cells(0).Text) Then Press(oLov.grdLOV, Keys.Space)
+        Next
+        Press(oLov.grdLOV, Keys.Enter)
+    End Sub
 
     ''' <summary>Closes every open form, so the next test starts with none.</summary>
     Public Sub CloseForms()
@@ -102,7 +129,7 @@ Public MustInherit Class DatabaseTest
         TestDatabase.Load()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         CloseForms()
     End Sub
 

@@ -17,12 +17,13 @@ Public Class TextReportTests
         rep.TotPagewise = "AMOUNT"
         rep.TotGrand = "QTY;AMOUNT"
         rep.TotalAnalysis()
+        rep.MultiHeadingColWidth(rep.ColHeadings)
         Return rep
     End Function
 
-    Private Function Sales() As ADODB.Recordset
+    Private Function Sales(Optional ByVal sSql As String = "SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY ITEM_NAME, SALE_ID") As ADODB.Recordset
         Sales = New ADODB.Recordset
-        Sales.Open("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY ITEM_NAME, SALE_ID", Con)
+        Sales.Open(sSql, Con)
     End Function
 
     Private Function Lines(ByVal rep As RepMod) As String()
@@ -97,10 +98,7 @@ Public Class TextReportTests
     <Fact>
     Public Sub PrintDetail80Col_PrintsANullDateBlankAndANullAmountAsZero()
         Dim rep As RepMod = NewReport("null80.txt")
-        rep.MultiHeadingColWidth(rep.ColHeadings)
-        Dim rs As New ADODB.Recordset
-        rs.Open("SELECT ITEM_NAME, CASE WHEN SALE_ID = 2 THEN NULL ELSE SALE_DATE END, QTY, CASE WHEN SALE_ID = 2 THEN NULL ELSE AMOUNT END AS AMOUNT FROM SALES ORDER BY SALE_ID", Con)
-        rep.PrintDetail80Col(rs)
+        rep.PrintDetail80Col(Sales("SELECT ITEM_NAME, CASE WHEN SALE_ID = 2 THEN NULL ELSE SALE_DATE END, QTY, CASE WHEN SALE_ID = 2 THEN NULL ELSE AMOUNT END AS AMOUNT FROM SALES ORDER BY SALE_ID"))
         rep.GrandTotPrint80col()
         Dim sLines() As String = Lines(rep)
         Assert.Equal(Row("2", "Banana", "", "1".PadLeft(13), "0.00".PadLeft(12)), sLines(1))
@@ -130,17 +128,13 @@ Public Class TextReportTests
     <Fact>
     Public Sub PrintDetailSupp80Col_GivesTheNextSerialToEachNewGroup()
         Dim rep As RepMod = NewReport("supp80.txt")
-        rep.MultiHeadingColWidth(rep.ColHeadings)
-        Dim rs As New ADODB.Recordset
-        rs.Open("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY SALE_ID", Con)
-        rep.PrintDetailSupp80Col(rs)
+        rep.PrintDetailSupp80Col(Sales("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY SALE_ID"))
         Assert.Equal({"1 Apple", "2 Banana", "3 Apple", "4 Cherry", "5 Banana"}, Lines(rep).Select(Function(s) s.Substring(4, 2) & s.Substring(12, 6).Trim))
     End Sub
 
     <Fact>
     Public Sub PrintGroup80Col_ShowsEachGroupOnceAndAlignsItsNumbers()
         Dim rep As RepMod = NewReport("group80.txt")
-        rep.MultiHeadingColWidth(rep.ColHeadings)
         rep.PrintGroup80Col(Sales)
         Assert.Equal({Row("1", "Apple", CStr(#12/20/2025#), "2".PadLeft(13), "100.00".PadRight(12)),
                       Row(" ", " ", CStr(#1/5/2026#), "3".PadLeft(13), "150.00".PadRight(12)),
