@@ -4,6 +4,7 @@ Public Enum ColKind
     Bit
     Int4
     Int8
+    Float8
     [Decimal]
     DateTime
     NVarChar
@@ -222,6 +223,7 @@ Public Class Engine
             Case "smallint" : Return ColKind.Bit
             Case "integer" : Return ColKind.Int4
             Case "bigint" : Return ColKind.Int8
+            Case "double precision", "real" : Return ColKind.Float8
             Case "numeric" : Return ColKind.Decimal
             Case "timestamp without time zone" : Return ColKind.DateTime
             Case Else : Return ColKind.NVarChar

@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft SQL Server: one client connection speaking TDS 7.4 (PRELOGIN, LOGIN7, SQL batch,
-' RPC sp_executesql), with SMP framing when the client asks for MARS. Each request is run to its
+' RPC sp_executesql, ATTENTION), with SMP framing when the client asks for MARS. Each request is run to its
 ' end on the connection's Engine and its whole answer is buffered before it is sent.
 Public Class TdsConnection
     Private ReadOnly Client As TcpClient
@@ -116,6 +116,8 @@ Public Class TdsConnection
                     w.Results(Engine.RunBatch(sql, New Dictionary(Of String, String)), False)
                 Case 3
                     Rpc(data, w)
+                Case 6
+                    w.Done(&HFD, &H20, 0, 0)
                 Case Else
                     Throw New NotSupportedException("TDS message type " & type & " is not supported by this stand-in.")
             End Select
@@ -357,6 +359,8 @@ Public Class TokenWriter
                     W.Write(New Byte() {&H26, 4})
                 Case ColKind.Int8
                     W.Write(New Byte() {&H26, 8})
+                Case ColKind.Float8
+                    W.Write(New Byte() {&H6D, 8})
                 Case ColKind.Decimal
                     W.Write(New Byte() {&H6A, 17, 38, CByte(c.Scale)})
                 Case ColKind.DateTime
@@ -397,6 +401,9 @@ Public Class TokenWriter
                 Case ColKind.Int8
                     W.Write(CByte(8))
                     W.Write(Long.Parse(v, inv))
+                Case ColKind.Float8
+                    W.Write(CByte(8))
+                    W.Write(Double.Parse(v, inv))
                 Case ColKind.Decimal
                     W.Write(CByte(17))
                     Dim neg = v.StartsWith("-")
