@@ -6,7 +6,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class ColumnChooserDialog
         Inherits Form
-        Private ReadOnly m_Chooser As UltraGridColumnChooser
 
         Friend Sub New(ByVal grid As UltraGrid)
             Text = "Column Chooser"
@@ -14,29 +13,21 @@ Namespace Infragistics.Win.UltraWinGrid
             StartPosition = FormStartPosition.Manual
             ShowInTaskbar = False
             Size = New Size(180, 260)
-            m_Chooser = New UltraGridColumnChooser(grid) With {.Dock = DockStyle.Fill}
-            Controls.Add(m_Chooser)
+            ColumnChooserControl = New UltraGridColumnChooser(grid) With {.Dock = DockStyle.Fill}
+            Controls.Add(ColumnChooserControl)
         End Sub
 
         Public ReadOnly Property ColumnChooserControl As UltraGridColumnChooser
-            Get
-                Return m_Chooser
-            End Get
-        End Property
     End Class
 
     Public Class UltraGridColumnChooser
         Inherits Control
-        Private ReadOnly m_Grid As UltraGrid
         Private ReadOnly m_List As New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True, .IntegralHeight = False}
         Private ReadOnly m_Columns As New List(Of UltraGridColumn)
-        Private ReadOnly m_Layout As New UltraGridLayout(Nothing)
 
         Friend Sub New(ByVal grid As UltraGrid)
-            m_Grid = grid
             Controls.Add(m_List)
-            Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
-            For Each c As UltraGridColumn In band.Columns.Order
+            For Each c As UltraGridColumn In grid.DisplayLayout.Band.Columns.Order
                 If c.ExcludeFromColumnChooser <> ExcludeFromColumnChooser.True Then
                     m_Columns.Add(c)
                     m_List.Items.Add(c.Header.Caption, Not c.Hidden)
@@ -51,12 +42,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public Property ColumnDisplayOrder As ColumnDisplayOrder
         Public Property SyncLookWithSourceGrid As Boolean
-
-        Public ReadOnly Property DisplayLayout As UltraGridLayout
-            Get
-                Return m_Layout
-            End Get
-        End Property
+        Public ReadOnly Property DisplayLayout As New UltraGridLayout(Nothing)
     End Class
 
 End Namespace

@@ -1,58 +1,40 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: the band's columns and their headers.
+Imports System.Collections.ObjectModel
 
 Namespace Infragistics.Win.UltraWinGrid
 
+    ''' <summary>The band's columns by index or key (any case); a missing key throws.</summary>
     Public Class ColumnsCollection
-        Implements IEnumerable
+        Inherits KeyedCollection(Of String, UltraGridColumn)
         Private ReadOnly m_Band As UltraGridBand
-        Friend ReadOnly List As New List(Of UltraGridColumn)
         ''' <summary>Columns in the order they are shown (hidden ones included).</summary>
         Friend ReadOnly Order As New List(Of UltraGridColumn)
 
         Friend Sub New(ByVal band As UltraGridBand)
+            MyBase.New(StringComparer.OrdinalIgnoreCase)
             m_Band = band
         End Sub
 
-        Friend Function Find(ByVal key As String) As UltraGridColumn
-            For Each c As UltraGridColumn In List
-                If String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase) Then Return c
-            Next
-            Return Nothing
+        Protected Overrides Function GetKeyForItem(ByVal item As UltraGridColumn) As String
+            Return item.Key
         End Function
 
-        ''' <summary>The column with this key (any case); a missing key throws.</summary>
-        Default Public ReadOnly Property Item(ByVal key As String) As UltraGridColumn
-            Get
-                Dim c As UltraGridColumn = Find(key)
-                If c Is Nothing Then Throw New ArgumentException("Key not found: " & key)
-                Return c
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridColumn
-            Get
-                Return List(index)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
+        ''' <summary>The column with this key, or Nothing.</summary>
+        Friend Function Find(ByVal key As String) As UltraGridColumn
+            Return If(key IsNot Nothing AndAlso Contains(key), Me(key), Nothing)
+        End Function
 
         Friend Function AddColumn(ByVal key As String, ByVal dataColumn As DataColumn) As UltraGridColumn
-            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key)
             Dim c As New UltraGridColumn(m_Band, key, dataColumn)
-            List.Add(c)
+            Add(c)
             Order.Add(c)
             m_Band.Changed()
             Return c
         End Function
 
         ''' <summary>Adds an unbound column at the end; its cells hold their own values (or its Formula's).</summary>
-        Public Function Add(ByVal key As String) As UltraGridColumn
+        Public Overloads Function Add(ByVal key As String) As UltraGridColumn
             Return AddColumn(key, Nothing)
         End Function
 
@@ -60,26 +42,22 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Find(key) IsNot Nothing
         End Function
 
-        Public Sub Remove(ByVal key As String)
-            Dim c As UltraGridColumn = Me(key)
-            List.Remove(c)
+        ''' <summary>Remove(key) also takes the column out of the shown order and the sort.</summary>
+        Protected Overrides Sub RemoveItem(ByVal index As Integer)
+            Dim c As UltraGridColumn = Me(index)
+            MyBase.RemoveItem(index)
             Order.Remove(c)
             m_Band.SortedColumns.Remove(c)
             m_Band.Changed()
         End Sub
 
         ''' <summary>Walks the columns by index, so columns added during the walk are visited too.</summary>
-        Public Function GetEnumerator() As ColumnEnumerator
+        Public Shadows Function GetEnumerator() As ColumnEnumerator
             Return New ColumnEnumerator(Me)
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return GetEnumerator()
         End Function
     End Class
 
     Public Class ColumnEnumerator
-        Implements IEnumerator
         Private ReadOnly m_Columns As ColumnsCollection
         Private m_Index As Integer = -1
 
@@ -89,31 +67,18 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public ReadOnly Property Current As UltraGridColumn
             Get
-                Return m_Columns.List(m_Index)
+                Return m_Columns(m_Index)
             End Get
         End Property
 
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return Current
-            End Get
-        End Property
-
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+        Public Function MoveNext() As Boolean
             m_Index += 1
-            Return m_Index < m_Columns.List.Count
+            Return m_Index < m_Columns.Count
         End Function
-
-        Private Sub Reset() Implements IEnumerator.Reset
-            m_Index = -1
-        End Sub
     End Class
 
     Public Class UltraGridColumn
-        Private ReadOnly m_Band As UltraGridBand
-        Private ReadOnly m_Key As String
         Friend ReadOnly DataColumn As DataColumn
-        Private ReadOnly m_Header As ColumnHeader
         Private m_Hidden As Boolean
         Private m_Width As Integer
         Private m_Format As String = ""
@@ -122,33 +87,19 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend AutoWidth As Integer
 
         Friend Sub New(ByVal band As UltraGridBand, ByVal key As String, ByVal dataColumn As DataColumn)
-            m_Band = band
-            m_Key = key
+            Me.Band = band
+            Me.Key = key
             Me.DataColumn = dataColumn
-            m_Header = New ColumnHeader(Me)
+            Header = New ColumnHeader(Me)
         End Sub
 
         Public ReadOnly Property Band As UltraGridBand
-            Get
-                Return m_Band
-            End Get
-        End Property
-
         Public ReadOnly Property Key As String
-            Get
-                Return m_Key
-            End Get
-        End Property
+        Public ReadOnly Property Header As ColumnHeader
 
         Public ReadOnly Property Index As Integer
             Get
-                Return m_Band.Columns.List.IndexOf(Me)
-            End Get
-        End Property
-
-        Public ReadOnly Property Header As ColumnHeader
-            Get
-                Return m_Header
+                Return Band.Columns.IndexOf(Me)
             End Get
         End Property
 
@@ -157,7 +108,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return m_Hidden
             End Get
             Set(ByVal value As Boolean)
-                m_Hidden = value : m_Band.Changed()
+                m_Hidden = value : Band.Changed()
             End Set
         End Property
 
@@ -165,16 +116,16 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property Width As Integer
             Get
                 If m_Width > 0 Then Return m_Width
-                If AutoWidth = 0 AndAlso m_Band.Layout IsNot Nothing Then AutoWidth = m_Band.Layout.Grid.MeasureColumn(Me)
+                If AutoWidth = 0 AndAlso Band.Layout IsNot Nothing Then AutoWidth = Band.Layout.Grid.MeasureColumn(Me)
                 Return If(AutoWidth > 0, AutoWidth, 100)
             End Get
             Set(ByVal value As Integer)
-                m_Width = Math.Max(0, value) : m_Band.Changed()
+                m_Width = Math.Max(0, value) : Band.Changed()
             End Set
         End Property
 
         Public Sub ResetWidth()
-            m_Width = 0 : AutoWidth = 0 : m_Band.Changed()
+            m_Width = 0 : AutoWidth = 0 : Band.Changed()
         End Sub
 
         ''' <summary>AllowEdit (default), NoEdit (read-only) or Disabled (cannot become the active cell by a click).</summary>
@@ -205,7 +156,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return m_Format
             End Get
             Set(ByVal value As String)
-                m_Format = If(value, "") : m_Band.Changed()
+                m_Format = If(value, "") : Band.Changed()
             End Set
         End Property
 
@@ -215,13 +166,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return m_Formula
             End Get
             Set(ByVal value As String)
-                m_Formula = If(value, "") : m_Band.Changed()
+                m_Formula = If(value, "") : Band.Changed()
             End Set
         End Property
 
         Public ReadOnly Property IsGroupByColumn As Boolean
             Get
-                Return m_Band.SortedColumns.IsGroupBy(Me)
+                Return Band.SortedColumns.IsGroupBy(Me)
             End Get
         End Property
 
@@ -232,24 +183,18 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Public Overrides Function ToString() As String
-            Return m_Key
+            Return Key
         End Function
     End Class
 
     Public Class ColumnHeader
-        Private ReadOnly m_Column As UltraGridColumn
         Private m_Caption As String
 
         Friend Sub New(ByVal column As UltraGridColumn)
-            m_Column = column
+            Me.Column = column
         End Sub
 
         Public ReadOnly Property Column As UltraGridColumn
-            Get
-                Return m_Column
-            End Get
-        End Property
-
         Public Property Appearance As Appearance = New Appearance
         Public Property CheckBoxAlignment As HeaderCheckBoxAlignment
         ''' <summary>Always shows a check box in the header that ticks or clears the whole column.</summary>
@@ -259,23 +204,23 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>Header text; the column key until set.</summary>
         Public Property Caption As String
             Get
-                Return If(m_Caption, m_Column.Key)
+                Return If(m_Caption, Column.Key)
             End Get
             Set(ByVal value As String)
-                m_Caption = value : m_Column.Band.Changed()
+                m_Caption = value : Column.Band.Changed()
             End Set
         End Property
 
         ''' <summary>Place among the band's columns; setting it moves the column there.</summary>
         Public Property VisiblePosition As Integer
             Get
-                Return m_Column.Band.Columns.Order.IndexOf(m_Column)
+                Return Column.Band.Columns.Order.IndexOf(Column)
             End Get
             Set(ByVal value As Integer)
-                Dim order As List(Of UltraGridColumn) = m_Column.Band.Columns.Order
-                order.Remove(m_Column)
-                order.Insert(Math.Max(0, Math.Min(value, order.Count)), m_Column)
-                m_Column.Band.Changed()
+                Dim order As List(Of UltraGridColumn) = Column.Band.Columns.Order
+                order.Remove(Column)
+                order.Insert(Math.Max(0, Math.Min(value, order.Count)), Column)
+                Column.Band.Changed()
             End Set
         End Property
 
@@ -289,18 +234,13 @@ Namespace Infragistics.Win.UltraWinGrid
     ''' <summary>The header part of the grid under a point (UIElement.ElementFromPoint).</summary>
     Public Class HeaderUIElement
         Inherits UIElement
-        Private ReadOnly m_Header As ColumnHeader
 
         Friend Sub New(ByVal grid As UltraGrid, ByVal parent As UIElement, ByVal header As ColumnHeader)
             MyBase.New(grid, parent)
-            m_Header = header
+            SelectableItem = header
         End Sub
 
         Public ReadOnly Property SelectableItem As ColumnHeader
-            Get
-                Return m_Header
-            End Get
-        End Property
     End Class
 
 End Namespace

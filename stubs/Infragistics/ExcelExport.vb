@@ -17,7 +17,7 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
         End Sub
 
         ''' <summary>Writes one worksheet: a bold caption row, then a row per line; numbers in numeric columns as numbers.</summary>
-        Public Function Export(ByVal grid As UltraGrid, ByVal fileName As String) As Object
+        Public Sub Export(ByVal grid As UltraGrid, ByVal fileName As String)
             Dim sheet As New GridSheet(grid, grid.DisplayLayout)
             Using w As XmlWriter = XmlWriter.Create(fileName, New XmlWriterSettings With {.Indent = True})
                 w.WriteProcessingInstruction("mso-application", "progid=""Excel.Sheet""")
@@ -40,8 +40,7 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
                 Next
                 w.WriteEndDocument()
             End Using
-            Return Nothing
-        End Function
+        End Sub
 
         Private Sub WriteRow(ByVal w As XmlWriter, ByVal sheet As GridSheet, ByVal texts As String(), ByVal bold As Boolean, ByVal numbers As Boolean)
             w.WriteStartElement("", "Row", ss)

@@ -44,44 +44,30 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Property Active As Boolean
             Get
-                For Each f As ColumnFilter In m_Filters.Values
-                    If f.FilterConditions.List.Count > 0 Then Return True
-                Next
-                Return False
+                Return m_Filters.Values.Any(Function(f) f.FilterConditions.List.Count > 0)
             End Get
         End Property
 
+        ''' <summary>True when the row meets every condition on the band's columns.</summary>
         Friend Function RowPasses(ByVal row As UltraGridRow) As Boolean
-            For Each f As ColumnFilter In m_Filters.Values
-                If m_Band.Columns.List.Contains(f.Column) Then
-                    For Each c As FilterCondition In f.FilterConditions.List
-                        If Not c.Meets(row) Then Return False
-                    Next
-                End If
-            Next
-            Return True
+            Return m_Filters.Values.Where(Function(f) m_Band.Columns.Contains(f.Column)).All(Function(f) f.FilterConditions.List.All(Function(c) c.Meets(row)))
         End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of ColumnFilter)(m_Filters.Values).GetEnumerator()
+            Return m_Filters.Values.ToList().GetEnumerator()
         End Function
     End Class
 
     Public Class ColumnFilter
         Friend ReadOnly Column As UltraGridColumn
-        Private ReadOnly m_Conditions As FilterConditionsCollection
 
         Friend Sub New(ByVal band As UltraGridBand, ByVal column As UltraGridColumn)
             Me.Column = column
-            m_Conditions = New FilterConditionsCollection(band, column)
+            FilterConditions = New FilterConditionsCollection(band, column)
         End Sub
 
         ''' <summary>All conditions must hold for a row to stay.</summary>
         Public ReadOnly Property FilterConditions As FilterConditionsCollection
-            Get
-                Return m_Conditions
-            End Get
-        End Property
     End Class
 
     Public Class FilterConditionsCollection

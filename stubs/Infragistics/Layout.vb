@@ -1,77 +1,40 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: the grid's layout, override settings and band.
-' Appearance settings are stored and ignored; the switches that change what the grid shows
-' (filter action, summary area, row selectors, auto-fit, group-by box) redraw it.
-Imports System.ComponentModel
+' Settings are stored; the switches that change what the grid shows (filter action, summary
+' area, row selectors, auto-fit, group-by box) redraw it.
 
 Namespace Infragistics.Win.UltraWinGrid
 
     Public Class UltraGridLayout
-        Private m_Grid As UltraGrid
-        Friend m_Bands As New BandsCollection
+        ''' <summary>Band 0, the only band: made from the bound table on every binding.</summary>
+        Friend Band As UltraGridBand
         Private m_Override As UltraGridOverride
         Private m_AutoFitStyle As AutoFitStyle
-        Private ReadOnly m_GroupByBox As GroupByBox
-        Private ReadOnly m_ValueLists As New ValueListsCollection
-        Private ReadOnly m_Serializer As New BandsSerializer
 
         Friend Sub New(ByVal grid As UltraGrid)
-            m_Grid = grid
+            Me.Grid = grid
             m_Override = New UltraGridOverride(Me)
-            m_GroupByBox = New GroupByBox(Me)
+            GroupByBox = New GroupByBox(Me)
         End Sub
 
         ''' <summary>Tells the grid that something it shows has changed.</summary>
         Friend Sub Changed()
-            If m_Grid IsNot Nothing AndAlso m_Grid.DisplayLayout Is Me Then m_Grid.MarkDirty()
+            If Grid IsNot Nothing AndAlso Grid.DisplayLayout Is Me Then Grid.MarkDirty()
         End Sub
 
         ''' <summary>A copy that shares the band's columns, rows and summaries but has its own settings (the print layout).</summary>
         Friend Function Clone() As UltraGridLayout
             Dim copy As UltraGridLayout = CType(MemberwiseClone(), UltraGridLayout)
             copy.m_Override = m_Override.Clone(copy)
-            copy.m_Bands = New BandsCollection
-            For Each b As UltraGridBand In m_Bands.List
-                copy.m_Bands.List.Add(b.Clone(copy))
-            Next
+            copy.Band = Band.Clone(copy)
             Return copy
         End Function
 
         Public ReadOnly Property Grid As UltraGrid
-            Get
-                Return m_Grid
-            End Get
-        End Property
-
-        Public ReadOnly Property ActiveRow As UltraGridRow
-            Get
-                Return m_Grid.ActiveRow
-            End Get
-        End Property
-
+        Public ReadOnly Property GroupByBox As GroupByBox
+        Public ReadOnly Property BandsSerializer As New BandsSerializer
+        Public ReadOnly Property ValueLists As New ValueListsCollection
         Public Property Appearance As Appearance = New Appearance
-
-        Public Property AutoFitStyle As AutoFitStyle
-            Get
-                Return m_AutoFitStyle
-            End Get
-            Set(ByVal value As AutoFitStyle)
-                m_AutoFitStyle = value : Changed()
-            End Set
-        End Property
-
-        Public ReadOnly Property Bands As BandsCollection
-            Get
-                Return m_Bands
-            End Get
-        End Property
-
-        Public ReadOnly Property BandsSerializer As BandsSerializer
-            Get
-                Return m_Serializer
-            End Get
-        End Property
-
         Public Property BorderStyle As UIElementBorderStyle
         Public Property InterBandSpacing As Integer
         Public Property MaxColScrollRegions As Integer
@@ -84,9 +47,24 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property UseFixedHeaders As Boolean
         Public Property ViewStyleBand As ViewStyleBand
 
-        Public ReadOnly Property GroupByBox As GroupByBox
+        Public ReadOnly Property ActiveRow As UltraGridRow
             Get
-                Return m_GroupByBox
+                Return Grid.ActiveRow
+            End Get
+        End Property
+
+        Public Property AutoFitStyle As AutoFitStyle
+            Get
+                Return m_AutoFitStyle
+            End Get
+            Set(ByVal value As AutoFitStyle)
+                m_AutoFitStyle = value : Changed()
+            End Set
+        End Property
+
+        Public ReadOnly Property Bands As BandsCollection
+            Get
+                Return New BandsCollection(Band)
             End Get
         End Property
 
@@ -98,28 +76,20 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public ReadOnly Property Rows As RowsCollection
             Get
-                Return m_Grid.Rows
+                Return Grid.Rows
             End Get
         End Property
 
         Public ReadOnly Property UIElement As UIElement
             Get
-                Return New UIElement(m_Grid, Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property ValueLists As ValueListsCollection
-            Get
-                Return m_ValueLists
+                Return New UIElement(Grid, Nothing)
             End Get
         End Property
 
         ''' <summary>Sets every column back to the width that fits its caption and texts.</summary>
         Public Sub PerformAutoResizeColumns(ByVal sizeHiddenColumns As Boolean, ByVal autoSizeType As PerformAutoSizeType)
-            For Each b As UltraGridBand In m_Bands.List
-                For Each c As UltraGridColumn In b.Columns.List
-                    c.ResetWidth()
-                Next
+            For Each c As UltraGridColumn In Band.Columns
+                c.ResetWidth()
             Next
         End Sub
     End Class
@@ -145,19 +115,20 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
     End Class
 
+    ''' <summary>The layout's bands: band 0 alone.</summary>
     Public Class BandsCollection
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of UltraGridBand)
+        Private ReadOnly m_Band As UltraGridBand
+
+        Friend Sub New(ByVal band As UltraGridBand)
+            m_Band = band
+        End Sub
 
         Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridBand
             Get
-                Return List(index)
+                If index <> 0 Then Throw New ArgumentOutOfRangeException(NameOf(index))
+                Return m_Band
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>The designer's band list: bands are made from the bound data, so what it adds is ignored.</summary>
@@ -172,31 +143,25 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class UltraGridBand
         Friend Layout As UltraGridLayout
-        Private m_Columns As ColumnsCollection
-        Private m_Summaries As SummarySettingsCollection
-        Private m_Sorted As SortedColumnsCollection
-        Private m_Filters As ColumnFiltersCollection
-        Private m_Override As UltraGridOverride
-        Private ReadOnly m_Header As New BandHeader
+        Private m_Override As New UltraGridOverride(Nothing)
 
         Public Sub New(ByVal key As String, ByVal parentIndex As Integer)
-            m_Columns = New ColumnsCollection(Me)
-            m_Summaries = New SummarySettingsCollection(Me)
-            m_Sorted = New SortedColumnsCollection(Me)
-            m_Filters = New ColumnFiltersCollection(Me)
-            m_Override = New UltraGridOverride(Nothing)
+            Columns = New ColumnsCollection(Me)
+            Summaries = New SummarySettingsCollection(Me)
+            SortedColumns = New SortedColumnsCollection(Me)
+            ColumnFilters = New ColumnFiltersCollection(Me)
         End Sub
 
         Friend Sub New(ByVal layout As UltraGridLayout)
             Me.New("", -1)
             Me.Layout = layout
-            m_Override = New UltraGridOverride(layout)
         End Sub
 
+        ''' <summary>A copy for another layout that shares the columns, summaries, sort and filters.</summary>
         Friend Function Clone(ByVal layout As UltraGridLayout) As UltraGridBand
             Dim copy As UltraGridBand = CType(MemberwiseClone(), UltraGridBand)
             copy.Layout = layout
-            copy.m_Override = m_Override.Clone(layout)
+            copy.m_Override = m_Override.Clone(Nothing)
             Return copy
         End Function
 
@@ -205,43 +170,19 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Public ReadOnly Property Columns As ColumnsCollection
-            Get
-                Return m_Columns
-            End Get
-        End Property
-
         Public ReadOnly Property Summaries As SummarySettingsCollection
-            Get
-                Return m_Summaries
-            End Get
-        End Property
-
         Public ReadOnly Property SortedColumns As SortedColumnsCollection
-            Get
-                Return m_Sorted
-            End Get
-        End Property
-
         Public ReadOnly Property ColumnFilters As ColumnFiltersCollection
-            Get
-                Return m_Filters
-            End Get
-        End Property
+        Public ReadOnly Property Header As New BandHeader
+        ''' <summary>Caption of the grand summary footer (shown when SummaryFooterCaptionVisible).</summary>
+        Public Property SummaryFooterCaption As String = ""
 
+        ''' <summary>The band's own settings: stored and ignored (the layout's Override rules the grid).</summary>
         Public ReadOnly Property Override As UltraGridOverride
             Get
                 Return m_Override
             End Get
         End Property
-
-        Public ReadOnly Property Header As BandHeader
-            Get
-                Return m_Header
-            End Get
-        End Property
-
-        ''' <summary>Caption of the grand summary footer (shown when SummaryFooterCaptionVisible).</summary>
-        Public Property SummaryFooterCaption As String = ""
 
         ''' <summary>Adds a blank row to the bound list and makes it the active row.</summary>
         Public Function AddNew() As UltraGridRow
@@ -249,7 +190,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
     End Class
 
-    ''' <summary>Grid-wide settings; appearance members are stored and ignored.</summary>
+    ''' <summary>Grid-wide settings; of the appearances the grid draws the active row and cell, filtered-in and summary value colours.</summary>
     Public Class UltraGridOverride
         Private m_Layout As UltraGridLayout
         Private m_AllowRowFiltering, m_RowSelectors, m_SummaryFooterCaptionVisible As DefaultableBoolean
@@ -257,8 +198,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Private m_SummaryDisplayArea As SummaryDisplayAreas
         Private m_RowSelectorNumberStyle As RowSelectorNumberStyle
         Private m_RowSelectorWidth As Integer
-        Private m_FilterUIType As FilterUIType
-        Friend SummaryDisplayAreaSet As Boolean
 
         Friend Sub New(ByVal layout As UltraGridLayout)
             m_Layout = layout
@@ -302,6 +241,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property CellMultiLine As DefaultableBoolean
         Public Property ColumnAutoSizeMode As ColumnAutoSizeMode
         Public Property ColumnSizingArea As ColumnSizingArea
+        Public Property FilterUIType As FilterUIType
         Public Property FixedHeaderIndicator As FixedHeaderIndicator
         Public Property GroupByRowInitialExpansionState As GroupByRowInitialExpansionState
         Public Property GroupByRowSpacingAfter As Integer
@@ -324,15 +264,6 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
             Set(ByVal value As DefaultableBoolean)
                 m_AllowRowFiltering = value : Changed()
-            End Set
-        End Property
-
-        Public Property FilterUIType As FilterUIType
-            Get
-                Return m_FilterUIType
-            End Get
-            Set(ByVal value As FilterUIType)
-                m_FilterUIType = value : Changed()
             End Set
         End Property
 
@@ -373,13 +304,13 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        ''' <summary>Where summaries without an area of their own show (Bottom when never set).</summary>
+        ''' <summary>Where summaries without an area of their own show (Bottom while 0, never set).</summary>
         Public Property SummaryDisplayArea As SummaryDisplayAreas
             Get
                 Return m_SummaryDisplayArea
             End Get
             Set(ByVal value As SummaryDisplayAreas)
-                m_SummaryDisplayArea = value : SummaryDisplayAreaSet = True : Changed()
+                m_SummaryDisplayArea = value : Changed()
             End Set
         End Property
 

@@ -96,39 +96,16 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class CancelablePrintPreviewEventArgs
         Inherits CancelEventArgs
-        Private ReadOnly m_Layout As UltraGridLayout
-        Private ReadOnly m_Document As PrintDocument
-        Private ReadOnly m_PageInfo As New LogicalPageLayoutInfo
-        Private ReadOnly m_Settings As New PrintPreviewSettings
 
         Friend Sub New(ByVal layout As UltraGridLayout, ByVal document As PrintDocument)
-            m_Layout = layout
-            m_Document = document
+            PrintLayout = layout
+            Me.PrintDocument = document
         End Sub
 
         Public ReadOnly Property PrintLayout As UltraGridLayout
-            Get
-                Return m_Layout
-            End Get
-        End Property
-
         Public ReadOnly Property PrintDocument As PrintDocument
-            Get
-                Return m_Document
-            End Get
-        End Property
-
-        Public ReadOnly Property DefaultLogicalPageLayoutInfo As LogicalPageLayoutInfo
-            Get
-                Return m_PageInfo
-            End Get
-        End Property
-
-        Public ReadOnly Property PrintPreviewSettings As PrintPreviewSettings
-            Get
-                Return m_Settings
-            End Get
-        End Property
+        Public ReadOnly Property DefaultLogicalPageLayoutInfo As New LogicalPageLayoutInfo
+        Public ReadOnly Property PrintPreviewSettings As New PrintPreviewSettings
     End Class
 
     Public Class LogicalPageLayoutInfo
@@ -152,10 +129,6 @@ Namespace Infragistics.Win.Printing
     ''' <summary>A print document with a header, a footer and page settings; prints the grid's lines set by PrintPreview.</summary>
     Public Class UltraPrintDocument
         Inherits PrintDocument
-        Private ReadOnly m_Header As New PageSection
-        Private ReadOnly m_Footer As New PageSection
-        Private ReadOnly m_Page As New PageArea
-        Private ReadOnly m_PageBody As New PageArea
         Private m_PageNumber, m_NextLine As Integer
         Friend Sheet As GridSheet
         Friend PageLayout As LogicalPageLayoutInfo
@@ -166,30 +139,10 @@ Namespace Infragistics.Win.Printing
 
         Public Property Appearance As Appearance = New Appearance
         Public Property PrintColorStyle As ColorRenderMode
-
-        Public ReadOnly Property Header As PageSection
-            Get
-                Return m_Header
-            End Get
-        End Property
-
-        Public ReadOnly Property Footer As PageSection
-            Get
-                Return m_Footer
-            End Get
-        End Property
-
-        Public ReadOnly Property Page As PageArea
-            Get
-                Return m_Page
-            End Get
-        End Property
-
-        Public ReadOnly Property PageBody As PageArea
-            Get
-                Return m_PageBody
-            End Get
-        End Property
+        Public ReadOnly Property Header As New PageSection
+        Public ReadOnly Property Footer As New PageSection
+        Public ReadOnly Property Page As New PageArea
+        Public ReadOnly Property PageBody As New PageArea
 
         Protected Overrides Sub OnBeginPrint(ByVal e As PrintEventArgs)
             m_PageNumber = 0 : m_NextLine = 0
@@ -200,14 +153,14 @@ Namespace Infragistics.Win.Printing
         Protected Overrides Sub OnPrintPage(ByVal e As PrintPageEventArgs)
             MyBase.OnPrintPage(e)
             m_PageNumber += 1
-            Dim surface As New GraphicsSurface(e.Graphics, If(m_PageBody.Appearance.FontData.Name, "Microsoft Sans Serif"))
+            Dim surface As New GraphicsSurface(e.Graphics, If(PageBody.Appearance.FontData.Name, "Microsoft Sans Serif"))
             Dim m As Rectangle = e.MarginBounds
-            Dim area As New RectangleF((m.Left + m_Page.Padding.Left) * 0.72F, (m.Top + m_Page.Padding.Top) * 0.72F, (m.Width - m_Page.Padding.Left - m_Page.Padding.Right) * 0.72F, (m.Height - m_Page.Padding.Top - m_Page.Padding.Bottom) * 0.72F)
+            Dim area As New RectangleF((m.Left + Page.Padding.Left) * 0.72F, (m.Top + Page.Padding.Top) * 0.72F, (m.Width - Page.Padding.Left - Page.Padding.Right) * 0.72F, (m.Height - Page.Padding.Top - Page.Padding.Bottom) * 0.72F)
             Dim h As Single = 14
-            DrawSection(surface, m_Header, New RectangleF(area.Left, area.Top, area.Width, h))
-            If (m_Header.BorderSides And Border3DSide.Bottom) <> 0 Then surface.Rule(area.Left, area.Top + h, area.Right)
-            DrawSection(surface, m_Footer, New RectangleF(area.Left, area.Bottom - h, area.Width, h))
-            area = New RectangleF(area.Left, area.Top + h + m_PageBody.Margins.Top, area.Width, area.Height - 2 * h - m_PageBody.Margins.Top - m_PageBody.Margins.Bottom)
+            DrawSection(surface, Header, New RectangleF(area.Left, area.Top, area.Width, h))
+            If (Header.BorderSides And Border3DSide.Bottom) <> 0 Then surface.Rule(area.Left, area.Top + h, area.Right)
+            DrawSection(surface, Footer, New RectangleF(area.Left, area.Bottom - h, area.Width, h))
+            area = New RectangleF(area.Left, area.Top + h + PageBody.Margins.Top, area.Width, area.Height - 2 * h - PageBody.Margins.Top - PageBody.Margins.Bottom)
             If PageLayout IsNot Nothing AndAlso PageLayout.PageHeader <> "" Then
                 Dim a As Appearance = PageLayout.PageHeaderAppearance
                 Dim ph As Single = Math.Max(PageLayout.PageHeaderHeight * 0.72F, 16)
@@ -268,23 +221,10 @@ Namespace Infragistics.Win.Printing
     End Class
 
     Public Class PageArea
-        Private ReadOnly m_Margins As New Spacing
-        Private ReadOnly m_Padding As New Spacing
-
         Public Property Appearance As Appearance = New Appearance
         Public Property BorderStyle As UIElementBorderStyle
-
-        Public ReadOnly Property Margins As Spacing
-            Get
-                Return m_Margins
-            End Get
-        End Property
-
-        Public ReadOnly Property Padding As Spacing
-            Get
-                Return m_Padding
-            End Get
-        End Property
+        Public ReadOnly Property Margins As New Spacing
+        Public ReadOnly Property Padding As New Spacing
     End Class
 
     Public Class Spacing

@@ -1,86 +1,56 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: rows, group-by rows and cells. A bound cell reads and
 ' writes its DataRow; an unbound cell keeps its own value or shows its column's formula.
+Imports System.Collections.ObjectModel
 
 Namespace Infragistics.Win.UltraWinGrid
 
+    ''' <summary>Rows in the order shown: the grid's top-level rows, or a group-by row's child rows.</summary>
     Public Class RowsCollection
-        Implements IEnumerable(Of UltraGridRow)
+        Inherits ReadOnlyCollection(Of UltraGridRow)
         Private ReadOnly m_Band As UltraGridBand
-        Friend ReadOnly List As List(Of UltraGridRow)
 
         Friend Sub New(ByVal band As UltraGridBand, ByVal rows As List(Of UltraGridRow))
+            MyBase.New(rows)
             m_Band = band
-            List = rows
             For i As Integer = 0 To rows.Count - 1
                 rows(i).m_Index = i
                 rows(i).ParentRows = Me
             Next
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridRow
-            Get
-                Return List(index)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
         Public ReadOnly Property ColumnFilters As ColumnFiltersCollection
             Get
                 Return m_Band.ColumnFilters
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     Public Class UltraGridRow
         Friend ReadOnly Grid As UltraGrid
-        Private ReadOnly m_Band As UltraGridBand
+        Friend ReadOnly Band As UltraGridBand
         Friend ReadOnly DataRow As DataRow
-        Friend ReadOnly m_ListIndex As Integer
         Friend m_Index As Integer
         Friend ParentRows As RowsCollection
         Friend FilteredOut As Boolean
-        Friend ReadOnly Unbound As New Dictionary(Of UltraGridColumn, Object)
+        Private ReadOnly m_Unbound As New Dictionary(Of UltraGridColumn, Object)
         Private ReadOnly m_CellList As New Dictionary(Of UltraGridColumn, UltraGridCell)
         Private m_Cells As CellsCollection
 
         Friend Sub New(ByVal grid As UltraGrid, ByVal band As UltraGridBand, ByVal dataRow As DataRow, ByVal listIndex As Integer)
             Me.Grid = grid
-            m_Band = band
+            Me.Band = band
             Me.DataRow = dataRow
-            m_ListIndex = listIndex
+            Me.ListIndex = listIndex
         End Sub
 
-        Public ReadOnly Property Band As UltraGridBand
-            Get
-                Return m_Band
-            End Get
-        End Property
+        ''' <summary>Position in the bound list.</summary>
+        Public ReadOnly Property ListIndex As Integer
 
         ''' <summary>Position in the rows collection that holds it (after sorting and grouping).</summary>
         Public ReadOnly Property Index As Integer
             Get
                 Return m_Index
-            End Get
-        End Property
-
-        ''' <summary>Position in the bound list.</summary>
-        Public ReadOnly Property ListIndex As Integer
-            Get
-                Return m_ListIndex
             End Get
         End Property
 
@@ -126,7 +96,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return DataRow(column.DataColumn)
             End If
             Dim v As Object = Nothing
-            If Unbound.TryGetValue(column, v) Then Return v
+            If m_Unbound.TryGetValue(column, v) Then Return v
             If column.DataType Is GetType(Boolean) Then Return False
             Return Nothing
         End Function
@@ -147,7 +117,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Catch ex As Exception
                     End Try
                 End If
-                Unbound(column) = value
+                m_Unbound(column) = value
             End If
             Grid.ValuesChanged()
         End Sub
@@ -181,7 +151,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ExpandKey As String
         Friend ChildRows As RowsCollection
         ''' <summary>All data rows under this group (any depth).</summary>
-        Friend DataRows As New List(Of UltraGridRow)
+        Friend ReadOnly DataRows As New List(Of UltraGridRow)
 
         Friend Sub New(ByVal grid As UltraGrid, ByVal band As UltraGridBand)
             MyBase.New(grid, band, Nothing, -1)
@@ -206,10 +176,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Friend Function Description() As String
-            Dim n As Integer = 0
-            For Each r As UltraGridRow In DataRows
-                If Grid.IsShown(r) Then n += 1
-            Next
+            Dim n As Integer = DataRows.Where(Function(r) Grid.IsShown(r)).Count()
             Return Column.Header.Caption & " : " & ValueText & " (" & n & If(n = 1, " item)", " items)")
         End Function
     End Class
@@ -241,27 +208,15 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class UltraGridCell
-        Private ReadOnly m_Row As UltraGridRow
-        Private ReadOnly m_Column As UltraGridColumn
         Private m_ValueList As ValueList
 
         Friend Sub New(ByVal row As UltraGridRow, ByVal column As UltraGridColumn)
-            m_Row = row
-            m_Column = column
+            Me.Row = row
+            Me.Column = column
         End Sub
 
         Public ReadOnly Property Row As UltraGridRow
-            Get
-                Return m_Row
-            End Get
-        End Property
-
         Public ReadOnly Property Column As UltraGridColumn
-            Get
-                Return m_Column
-            End Get
-        End Property
-
         Public Property Tag As Object
 
         ''' <summary>The drop-down list of this cell; Text shows the display text of the matching item.</summary>
@@ -270,37 +225,37 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return m_ValueList
             End Get
             Set(ByVal value As ValueList)
-                m_ValueList = value : m_Row.Grid.Invalidate()
+                m_ValueList = value : Row.Grid.Invalidate()
             End Set
         End Property
 
         ''' <summary>The value (DBNull for a null field); setting it writes to the bound row.</summary>
         Public Property Value As Object
             Get
-                Return m_Row.GetValue(m_Column)
+                Return Row.GetValue(Column)
             End Get
             Set(ByVal value As Object)
-                m_Row.SetValue(m_Column, value)
+                Row.SetValue(Column, value)
             End Set
         End Property
 
         ''' <summary>The text as shown: formatted, value-list text, "True"/"False", "" for null.</summary>
         Public ReadOnly Property Text As String
             Get
-                Return m_Row.GetText(m_Column, m_ValueList)
+                Return Row.GetText(Column, m_ValueList)
             End Get
         End Property
 
         Public ReadOnly Property Width As Integer
             Get
-                Return m_Column.Width
+                Return Column.Width
             End Get
         End Property
 
         ''' <summary>Makes this the active cell (BeforeCellActivate may cancel it).</summary>
         Public Function Activate() As Boolean
-            m_Row.Grid.ActiveCell = Me
-            Return m_Row.Grid.ActiveCell Is Me
+            Row.Grid.ActiveCell = Me
+            Return Row.Grid.ActiveCell Is Me
         End Function
     End Class
 

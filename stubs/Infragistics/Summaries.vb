@@ -1,57 +1,38 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: summaries (Sum, Average, Count) and sorted/grouped columns.
+Imports System.Collections.ObjectModel
 
 Namespace Infragistics.Win.UltraWinGrid
 
+    ''' <summary>The band's summaries by index or key (any case); a missing key throws.</summary>
     Public Class SummarySettingsCollection
-        Implements IEnumerable
+        Inherits KeyedCollection(Of String, SummarySettings)
         Private ReadOnly m_Band As UltraGridBand
-        Friend ReadOnly List As New List(Of SummarySettings)
 
         Friend Sub New(ByVal band As UltraGridBand)
+            MyBase.New(StringComparer.OrdinalIgnoreCase)
             m_Band = band
         End Sub
 
-        Private Function Find(ByVal key As String) As SummarySettings
-            For Each s As SummarySettings In List
-                If String.Equals(s.Key, key, StringComparison.OrdinalIgnoreCase) Then Return s
-            Next
-            Return Nothing
+        Protected Overrides Function GetKeyForItem(ByVal item As SummarySettings) As String
+            Return item.Key
         End Function
 
-        ''' <summary>The summary with this key; a missing key throws.</summary>
-        Default Public ReadOnly Property Item(ByVal key As String) As SummarySettings
-            Get
-                Dim s As SummarySettings = Find(key)
-                If s Is Nothing Then Throw New ArgumentException("Key not found: " & key)
-                Return s
-            End Get
-        End Property
-
-        Public Function Add(ByVal key As String, ByVal summaryType As SummaryType, ByVal sourceColumn As UltraGridColumn, ByVal summaryPosition As SummaryPosition) As SummarySettings
-            If Find(key) IsNot Nothing Then Throw New ArgumentException("Key already exists: " & key)
+        Public Overloads Function Add(ByVal key As String, ByVal summaryType As SummaryType, ByVal sourceColumn As UltraGridColumn, ByVal summaryPosition As SummaryPosition) As SummarySettings
             Dim s As New SummarySettings(m_Band, key, summaryType, sourceColumn)
-            List.Add(s)
+            Add(s)
             m_Band.Changed()
             Return s
         End Function
 
         Public Function Exists(ByVal key As String) As Boolean
-            Return Find(key) IsNot Nothing
+            Return Contains(key)
         End Function
 
-        Public Function IndexOf(ByVal summary As SummarySettings) As Integer
-            Return List.IndexOf(summary)
-        End Function
-
-        Public Sub RemoveAt(ByVal index As Integer)
-            List.RemoveAt(index)
+        Protected Overrides Sub RemoveItem(ByVal index As Integer)
+            MyBase.RemoveItem(index)
             m_Band.Changed()
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     Public Class SummarySettings
@@ -61,7 +42,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly SourceColumn As UltraGridColumn
         Private m_DisplayFormat As String
         Private m_Area As SummaryDisplayAreas
-        Private m_AreaSet As Boolean
 
         Friend Sub New(ByVal band As UltraGridBand, ByVal key As String, ByVal summaryType As SummaryType, ByVal sourceColumn As UltraGridColumn)
             m_Band = band
@@ -85,53 +65,30 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        ''' <summary>Where this summary shows; until set, the Override's SummaryDisplayArea.</summary>
+        ''' <summary>Where this summary shows; until set (0), the Override's SummaryDisplayArea.</summary>
         Public Property SummaryDisplayArea As SummaryDisplayAreas
             Get
                 Return m_Area
             End Get
             Set(ByVal value As SummaryDisplayAreas)
-                m_Area = value : m_AreaSet = True : m_Band.Changed()
+                m_Area = value : m_Band.Changed()
             End Set
         End Property
 
+        ''' <summary>Where this summary shows with the given layout: Bottom when neither sets an area.</summary>
         Friend Function AreaIn(ByVal layout As UltraGridLayout) As SummaryDisplayAreas
-            If m_AreaSet Then Return m_Area
-            If layout.Override.SummaryDisplayAreaSet Then Return layout.Override.SummaryDisplayArea
-            Return SummaryDisplayAreas.Bottom
+            Dim area As SummaryDisplayAreas = If(m_Area <> 0, m_Area, layout.Override.SummaryDisplayArea)
+            Return If(area <> 0, area, SummaryDisplayAreas.Bottom)
         End Function
 
-        ''' <summary>The summary over the given rows: Sum and Average of the numeric values, Count of the rows.</summary>
+        ''' <summary>The summary over the given rows: Count of the rows, Sum and Average of the numeric values (Double when any is one).</summary>
         Friend Function Compute(ByVal rows As IEnumerable(Of UltraGridRow)) As Object
-            Dim total As Decimal = 0, dtotal As Double = 0, useDouble As Boolean = False
-            Dim n As Integer = 0, count As Integer = 0
-            For Each r As UltraGridRow In rows
-                count += 1
-                Dim v As Object = r.GetValue(SourceColumn)
-                If v Is Nothing OrElse IsDBNull(v) Then Continue For
-                If TypeOf v Is Double OrElse TypeOf v Is Single Then useDouble = True
-                Try
-                    If useDouble Then
-                        dtotal += Convert.ToDouble(v)
-                    Else
-                        total += Convert.ToDecimal(v)
-                    End If
-                    n += 1
-                Catch ex As Exception
-                End Try
-            Next
-            If useDouble Then dtotal += Convert.ToDouble(total)
-            Select Case SummaryType
-                Case SummaryType.Count
-                    Return count
-                Case SummaryType.Average
-                    If n = 0 Then Return 0
-                    If useDouble Then Return dtotal / n
-                    Return total / n
-                Case Else
-                    If useDouble Then Return dtotal
-                    Return total
-            End Select
+            If SummaryType = SummaryType.Count Then Return rows.Count()
+            Dim values As List(Of Object) = rows.Select(Function(r) r.GetValue(SourceColumn)).Where(Function(v) IsNumeric(v)).ToList()
+            Dim n As Integer = If(SummaryType = SummaryType.Average, Math.Max(1, values.Count), 1)
+            If values.Any(Function(v) TypeOf v Is Double OrElse TypeOf v Is Single) Then Return values.Sum(Function(v) Convert.ToDouble(v)) / n
+            Dim total As Decimal = values.Sum(Function(v) Convert.ToDecimal(v))
+            Return If(n = 1, total, total / n)
         End Function
 
         Friend Function FormatValue(ByVal value As Object) As String
@@ -158,10 +115,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Friend Function Entry(ByVal column As UltraGridColumn) As SortedColumn
-            For Each s As SortedColumn In List
-                If s.Column Is column Then Return s
-            Next
-            Return Nothing
+            Return List.Find(Function(s) s.Column Is column)
         End Function
 
         ''' <summary>Sorts by the column (descending when True), or groups by it; group-by columns come first.</summary>
@@ -192,10 +146,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Public Function Exists(ByVal key As String) As Boolean
-            For Each s As SortedColumn In List
-                If String.Equals(s.Column.Key, key, StringComparison.OrdinalIgnoreCase) Then Return True
-            Next
-            Return False
+            Return List.Exists(Function(s) String.Equals(s.Column.Key, key, StringComparison.OrdinalIgnoreCase))
         End Function
 
         Public Sub Remove(ByVal column As UltraGridColumn)

@@ -53,14 +53,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private Enum HitKind
             None
-            GroupBox
             Header
             HeaderCheck
             HeaderFilter
             HeaderSizer
             Selector
             Line
-            Fixed
         End Enum
 
         Private ReadOnly m_Layout As UltraGridLayout
@@ -102,8 +100,6 @@ Namespace Infragistics.Win.UltraWinGrid
             BackColor = SystemColors.Window
             TabStop = True
             m_Layout = New UltraGridLayout(Me)
-            m_Layout.m_Bands.List.Add(New UltraGridBand(m_Layout))
-            m_Rows = New RowsCollection(m_Layout.Bands(0), New List(Of UltraGridRow))
             Calc = New FormulaCalc(Me)
             m_TextEditor = New CellTextBox With {.Owner = Me, .Visible = False, .BorderStyle = Windows.Forms.BorderStyle.None}
             m_ListEditor = New CellComboBox With {.Owner = Me, .Visible = False, .DropDownStyle = ComboBoxStyle.DropDownList}
@@ -115,6 +111,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Controls.Add(m_HScroll)
             Controls.Add(m_TextEditor)
             Controls.Add(m_ListEditor)
+            Bind()
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -167,8 +164,7 @@ Namespace Infragistics.Win.UltraWinGrid
             m_Expanded.Clear()
             DataRows.Clear()
             Dim band As New UltraGridBand(m_Layout)
-            m_Layout.m_Bands.List.Clear()
-            m_Layout.m_Bands.List.Add(band)
+            m_Layout.Band = band
             m_View = Nothing
             If TypeOf m_DataSource Is DataView Then
                 m_View = CType(m_DataSource, DataView)
@@ -209,9 +205,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>Something that changes which rows show or how: rows are sorted, grouped and filtered again.</summary>
         Friend Sub MarkDirty()
             m_Dirty = True
-            m_Version += 1
-            Calc.Clear()
-            Invalidate()
+            ValuesChanged()
         End Sub
 
         ''' <summary>A cell value changed: formulas and summaries are worked out again.</summary>
@@ -224,7 +218,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub EnsureRows()
             If Not m_Dirty Then Return
             m_Dirty = False
-            Dim band As UltraGridBand = m_Layout.Bands(0)
+            Dim band As UltraGridBand = m_Layout.Band
             For Each r As UltraGridRow In DataRows
                 r.FilteredOut = Not band.ColumnFilters.RowPasses(r)
             Next
@@ -260,9 +254,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
                 Dim children As List(Of UltraGridRow) = If(level + 1 < cols.Count, MakeGroups(band, g.DataRows, cols, level + 1, key), New List(Of UltraGridRow)(g.DataRows))
                 g.ChildRows = New RowsCollection(band, children)
-                For Each child As UltraGridRow In children
-                    child.ParentRows = g.ChildRows
-                Next
             Next
             Return result
         End Function
@@ -313,10 +304,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public Function GetRow(ByVal child As ChildRow) As UltraGridRow
             EnsureRows()
-            For Each r As UltraGridRow In m_Rows.List
-                If IsShown(r) Then Return r
-            Next
-            Return Nothing
+            Return m_Rows.FirstOrDefault(Function(r) IsShown(r))
         End Function
 
 #End Region
@@ -325,7 +313,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>The columns shown, in their order.</summary>
         Friend Function VisibleColumns(ByVal layout As UltraGridLayout) As List(Of UltraGridColumn)
-            Return layout.Bands(0).Columns.Order.Where(Function(c) Not c.Hidden).ToList()
+            Return layout.Band.Columns.Order.Where(Function(c) Not c.Hidden).ToList()
         End Function
 
         ''' <summary>
@@ -335,7 +323,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Function GetLines(ByVal layout As UltraGridLayout, ByVal withFixed As Boolean) As List(Of GridLine)
             EnsureRows()
             Dim lines As New List(Of GridLine)
-            AddRowLines(lines, layout, m_Rows.List)
+            AddRowLines(lines, layout, m_Rows)
             Dim shown As List(Of UltraGridRow) = ShownDataRows()
             AddSummaryLines(lines, layout, shown, SummaryDisplayAreas.Bottom, Nothing)
             If withFixed Then AddSummaryLines(lines, layout, shown, SummaryDisplayAreas.BottomFixed, Nothing)
@@ -355,7 +343,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Return texts
         End Function
 
-        Private Sub AddRowLines(ByVal lines As List(Of GridLine), ByVal layout As UltraGridLayout, ByVal rows As List(Of UltraGridRow))
+        Private Sub AddRowLines(ByVal lines As List(Of GridLine), ByVal layout As UltraGridLayout, ByVal rows As RowsCollection)
             Dim number As Integer = 0
             For Each r As UltraGridRow In rows
                 If Not IsShown(r) Then Continue For
@@ -363,7 +351,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim g As UltraGridGroupByRow = CType(r, UltraGridGroupByRow)
                     lines.Add(New GridLine With {.Kind = GridLineKind.GroupBy, .Row = g, .Caption = g.Description()})
                     If g.Expanded Then
-                        AddRowLines(lines, layout, g.ChildRows.List)
+                        AddRowLines(lines, layout, g.ChildRows)
                         AddSummaryLines(lines, layout, g.DataRows.Where(Function(x) IsShown(x)).ToList(), SummaryDisplayAreas.GroupByRowsFooter, g)
                     End If
                 Else
@@ -375,14 +363,14 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>Summary lines for one area; a summary in both Bottom and BottomFixed shows in the fixed one.</summary>
         Private Sub AddSummaryLines(ByVal lines As List(Of GridLine), ByVal layout As UltraGridLayout, ByVal rows As List(Of UltraGridRow), ByVal area As SummaryDisplayAreas, ByVal group As UltraGridGroupByRow)
-            Dim band As UltraGridBand = layout.Bands(0)
+            Dim band As UltraGridBand = layout.Band
             Dim stacks As New Dictionary(Of UltraGridColumn, List(Of SummarySettings))
             Dim depth As Integer = 0
-            For Each s As SummarySettings In band.Summaries.List
+            For Each s As SummarySettings In band.Summaries
                 Dim a As SummaryDisplayAreas = s.AreaIn(layout)
                 If (a And area) = 0 Then Continue For
                 If area = SummaryDisplayAreas.Bottom AndAlso (a And SummaryDisplayAreas.BottomFixed) <> 0 Then Continue For
-                If Not band.Columns.List.Contains(s.SourceColumn) Then Continue For
+                If Not band.Columns.Contains(s.SourceColumn) Then Continue For
                 If Not stacks.ContainsKey(s.SourceColumn) Then stacks(s.SourceColumn) = New List(Of SummarySettings)
                 stacks(s.SourceColumn).Add(s)
                 depth = Math.Max(depth, stacks(s.SourceColumn).Count)
@@ -446,11 +434,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        Public Function PerformAction(ByVal action As UltraGridAction) As Boolean
-            Return PerformAction(action, False, False)
-        End Function
-
-        Public Function PerformAction(ByVal action As UltraGridAction, ByVal shift As Boolean, ByVal control As Boolean) As Boolean
+        Public Function PerformAction(ByVal action As UltraGridAction, Optional ByVal shift As Boolean = False, Optional ByVal control As Boolean = False) As Boolean
             EnsureRows()
             Select Case action
                 Case UltraGridAction.EnterEditMode
@@ -690,7 +674,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Select Case e.KeyCode
                 Case Keys.Up : MoveRow(-1)
                 Case Keys.Down : MoveRow(1)
-                Case Keys.PageUp : MoveRow(-Math.Min(Math.Max(1, m_Capacity - 1), Math.Max(1, LineOfActive())))
+                Case Keys.PageUp : MoveRow(-Math.Min(Math.Max(1, m_Capacity - 1), Math.Max(1, m_Lines.FindIndex(Function(l) l.Row Is m_ActiveRow))))
                 Case Keys.PageDown : MoveRow(Math.Max(1, m_Capacity - 1))
                 Case Keys.Left : ExitEdit(True) : MoveCell(-1)
                 Case Keys.Right : ExitEdit(True) : MoveCell(1)
@@ -708,15 +692,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 Case Else : e.Handled = False
             End Select
         End Sub
-
-        Private Function LineOfActive() As Integer
-            Dim i As Integer = 0
-            For Each l As GridLine In m_Lines
-                If l.Row Is m_ActiveRow Then Return i
-                i += 1
-            Next
-            Return 0
-        End Function
 
         ''' <summary>Typing into an editable cell starts editing it.</summary>
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
@@ -815,7 +790,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If e.Button = MouseButtons.Left AndAlso m_DownCell IsNot Nothing Then
                 Dim col As UltraGridColumn = Nothing, li As Integer
                 If HitTest(e.Location, col, li) = HitKind.Line AndAlso m_Lines(li).Row Is m_DownCell.Row AndAlso col Is m_DownCell.Column Then
-                    RaiseEvent ClickCell(Me, New ClickCellEventArgs(m_DownCell))
+                    RaiseEvent ClickCell(Me, New ClickCellEventArgs)
                 End If
             End If
             m_DownCell = Nothing
@@ -846,7 +821,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private Sub SortByHeader(ByVal col As UltraGridColumn, ByVal keepOthers As Boolean)
             ExitEdit(True)
-            Dim sorted As SortedColumnsCollection = m_Layout.Bands(0).SortedColumns
+            Dim sorted As SortedColumnsCollection = m_Layout.Band.SortedColumns
             Dim entry As SortedColumnsCollection.SortedColumn = sorted.Entry(col)
             If Not keepOthers Then
                 For Each s As SortedColumnsCollection.SortedColumn In sorted.List.ToArray()
@@ -888,7 +863,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
             MyBase.OnFontChanged(e)
             m_HeaderFont = Nothing
-            For Each c As UltraGridColumn In m_Layout.Bands(0).Columns.List
+            For Each c As UltraGridColumn In m_Layout.Band.Columns
                 c.AutoWidth = 0
             Next
             MarkDirty()
@@ -1040,8 +1015,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Measure()
             col = Nothing
             line = -1
-            If Not ClientRectangle.Contains(p) Then Return HitKind.None
-            If p.Y < m_BoxH Then Return HitKind.GroupBox
+            If Not ClientRectangle.Contains(p) OrElse p.Y < m_BoxH Then Return HitKind.None
             Dim offset As Integer
             If p.Y < m_BoxH + m_HeadH Then
                 If p.X < 1 + m_SelW Then Return HitKind.None
@@ -1053,9 +1027,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 If col.Header.CheckBoxVisibility = HeaderCheckBoxVisibility.Always AndAlso offset < 20 Then Return HitKind.HeaderCheck
                 Return HitKind.Header
             End If
-            If p.Y >= m_FixedTop Then Return HitKind.Fixed
             line = m_TopLine + (p.Y - BodyTop()) \ m_RowH
-            If line < 0 OrElse line >= m_Lines.Count OrElse p.Y < BodyTop() Then Return HitKind.None
+            If p.Y < BodyTop() OrElse p.Y >= m_FixedTop OrElse line < 0 OrElse line >= m_Lines.Count Then Return HitKind.None
             If p.X < 1 + m_SelW Then Return If(m_Lines(line).Kind = GridLineKind.Data, HitKind.Selector, HitKind.None)
             col = ColumnAt(p.X, offset)
             Return HitKind.Line
@@ -1090,7 +1063,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If m_BoxH > 0 Then
                     Dim box As New Rectangle(1, 1, ClientSize.Width - 2, m_BoxH - 1)
                     g.FillRectangle(SystemBrushes.ControlDark, box)
-                    Dim grouped As String = String.Join("  >  ", m_Layout.Bands(0).SortedColumns.List.Where(Function(s) s.GroupBy).Select(Function(s) s.Column.Header.Caption).ToArray())
+                    Dim grouped As String = String.Join("  >  ", m_Layout.Band.SortedColumns.List.Where(Function(s) s.GroupBy).Select(Function(s) s.Column.Header.Caption).ToArray())
                     TextRenderer.DrawText(g, If(grouped = "", "Drag a column header here to group by that column", "Grouped by: " & grouped), Font, box, Color.White, TextFormatFlags.VerticalCenter Or TextFormatFlags.Left Or TextFormatFlags.EndEllipsis)
                 End If
                 ' Headers.
@@ -1103,7 +1076,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 g.ResetClip()
                 ' Lines.
                 Dim y As Integer = BodyTop()
-                Dim filtering As Boolean = m_Layout.Override.RowFilterAction = RowFilterAction.AppearancesOnly AndAlso m_Layout.Bands(0).ColumnFilters.Active
+                Dim filtering As Boolean = m_Layout.Override.RowFilterAction = RowFilterAction.AppearancesOnly AndAlso m_Layout.Band.ColumnFilters.Active
                 For li As Integer = m_TopLine To Math.Min(m_Lines.Count - 1, m_TopLine + m_Capacity)
                     If y >= m_FixedTop Then Exit For
                     DrawLine(g, m_Lines(li), y, viewRight, gridPen, filtering, m_FixedTop)

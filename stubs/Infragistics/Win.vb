@@ -1,7 +1,7 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: the Infragistics.Win appearance types, value lists and
-' UI elements. Appearance settings are stored and not drawn, except where a note says so.
-Imports System.ComponentModel
+' UI elements. Appearance settings are stored; the grid and printing draw with a few of them.
+Imports System.Collections.ObjectModel
 
 Namespace Infragistics.Win
 
@@ -53,9 +53,8 @@ Namespace Infragistics.Win
         Color = 1
     End Enum
 
-    ''' <summary>Appearance settings: stored; TextHAlign, ForeColor and BackColor of cells are drawn.</summary>
+    ''' <summary>Appearance settings: stored; what the grid and the print page draw with is read where they draw.</summary>
     Public Class Appearance
-        Private m_FontData As FontData
         Public Property BackColor As Color = Color.Empty
         Public Property BackColor2 As Color = Color.Empty
         Public Property BackGradientStyle As GradientStyle
@@ -71,87 +70,42 @@ Namespace Infragistics.Win
         Public Property TextVAlignAsString As String = ""
         Public Property ThemedElementAlpha As Alpha
 
-        Public ReadOnly Property FontData As FontData
-            Get
-                If m_FontData Is Nothing Then m_FontData = New FontData
-                Return m_FontData
-            End Get
-        End Property
+        Public ReadOnly Property FontData As New FontData
 
         ''' <summary>True once any font setting was made through FontData.</summary>
         Public ReadOnly Property HasFontData As Boolean
             Get
-                Return m_FontData IsNot Nothing AndAlso m_FontData.IsSet
+                Return FontData.IsSet
             End Get
         End Property
     End Class
 
     Public Class FontData
-        Private m_Bold, m_Underline As DefaultableBoolean
-        Private m_BoldAsString, m_Name As String
-        Private m_Size As Single
-        Friend IsSet As Boolean
-
         Public Property Bold As DefaultableBoolean
-            Get
-                Return m_Bold
-            End Get
-            Set(ByVal value As DefaultableBoolean)
-                m_Bold = value : IsSet = True
-            End Set
-        End Property
         Public Property BoldAsString As String
-            Get
-                Return m_BoldAsString
-            End Get
-            Set(ByVal value As String)
-                m_BoldAsString = value : IsSet = True
-            End Set
-        End Property
         Public Property Name As String
-            Get
-                Return m_Name
-            End Get
-            Set(ByVal value As String)
-                m_Name = value : IsSet = True
-            End Set
-        End Property
         Public Property SizeInPoints As Single
-            Get
-                Return m_Size
-            End Get
-            Set(ByVal value As Single)
-                m_Size = value : IsSet = True
-            End Set
-        End Property
         Public Property Underline As DefaultableBoolean
+
+        ''' <summary>True when any setting differs from its default.</summary>
+        Friend ReadOnly Property IsSet As Boolean
             Get
-                Return m_Underline
+                Return Bold <> DefaultableBoolean.Default OrElse Underline <> DefaultableBoolean.Default OrElse BoldAsString IsNot Nothing OrElse Name IsNot Nothing OrElse SizeInPoints <> 0
             End Get
-            Set(ByVal value As DefaultableBoolean)
-                m_Underline = value : IsSet = True
-            End Set
         End Property
     End Class
 
     ''' <summary>A list of data values with display texts, shown as a drop-down in a cell.</summary>
     Public Class ValueList
-        Private ReadOnly m_Items As New ValueListItemsCollection
         Friend Key As String
 
-        Public ReadOnly Property ValueListItems As ValueListItemsCollection
-            Get
-                Return m_Items
-            End Get
-        End Property
+        Public ReadOnly Property ValueListItems As New ValueListItemsCollection
 
         ''' <summary>The display text of the item whose data value equals value, or Nothing.</summary>
         Friend Function DisplayTextOf(ByVal value As Object) As String
             If value Is Nothing OrElse IsDBNull(value) Then Return Nothing
-            For Each item As ValueListItem In m_Items.Items
-                If item.DataValue IsNot Nothing AndAlso item.DataValue.ToString = value.ToString Then Return item.DisplayText
-            Next
-            Return Nothing
+            Dim found As ValueListItem = ValueListItems.Items.Find(Function(item) item.DataValue IsNot Nothing AndAlso item.DataValue.ToString = value.ToString)
+            Return If(found Is Nothing, Nothing, found.DisplayText)
         End Function
     End Class
 
@@ -174,30 +128,26 @@ Namespace Infragistics.Win
         End Function
     End Class
 
+    ''' <summary>The layout's value lists by key (any case); a missing key throws.</summary>
     Public Class ValueListsCollection
-        Private ReadOnly m_Lists As New List(Of ValueList)
+        Inherits KeyedCollection(Of String, ValueList)
 
-        Default Public ReadOnly Property Item(ByVal key As String) As ValueList
-            Get
-                For Each vl As ValueList In m_Lists
-                    If String.Equals(vl.Key, key, StringComparison.OrdinalIgnoreCase) Then Return vl
-                Next
-                Throw New ArgumentException("Key not found: " & key)
-            End Get
-        End Property
+        Friend Sub New()
+            MyBase.New(StringComparer.OrdinalIgnoreCase)
+        End Sub
 
-        Public Function Add(ByVal key As String) As ValueList
-            If Exists(key) Then Throw New ArgumentException("Key already exists: " & key)
+        Protected Overrides Function GetKeyForItem(ByVal item As ValueList) As String
+            Return item.Key
+        End Function
+
+        Public Overloads Function Add(ByVal key As String) As ValueList
             Dim vl As New ValueList With {.Key = key}
-            m_Lists.Add(vl)
+            Add(vl)
             Return vl
         End Function
 
         Public Function Exists(ByVal key As String) As Boolean
-            For Each vl As ValueList In m_Lists
-                If String.Equals(vl.Key, key, StringComparison.OrdinalIgnoreCase) Then Return True
-            Next
-            Return False
+            Return Contains(key)
         End Function
     End Class
 
