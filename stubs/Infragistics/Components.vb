@@ -12,10 +12,7 @@ Namespace Infragistics.Win.UltraWinCalcManager
         Inherits Component
         Implements ISupportInitialize
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal container As IContainer)
+        Public Sub New(Optional ByVal container As IContainer = Nothing)
             If container IsNot Nothing Then container.Add(Me)
         End Sub
 

@@ -595,7 +595,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
         End Sub
 
-        ''' <summary>Text box editor: Enter, Tab and the up/down arrows go to the grid's KeyDown.</summary>
+        ''' <summary>Text box editor: Escape cancels the edit; Enter, Tab and the up/down arrows go to the grid's KeyDown.</summary>
         Private Class CellTextBox
             Inherits TextBox
             Friend Owner As UltraGrid
@@ -614,7 +614,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Sub
         End Class
 
-        ''' <summary>List editor for value-list cells: Enter and Tab go to the grid's KeyDown, and the arrows too while it is closed.</summary>
+        ''' <summary>List editor for value-list cells: Escape cancels the edit; Enter and Tab go to the grid's KeyDown, and the arrows too while it is closed.</summary>
         Private Class CellComboBox
             Inherits ComboBox
             Friend Owner As UltraGrid

@@ -72,7 +72,7 @@ Namespace Infragistics.Win
 
         Public ReadOnly Property FontData As New FontData
 
-        ''' <summary>True once any font setting was made through FontData.</summary>
+        ''' <summary>True when any FontData setting differs from its default.</summary>
         Public ReadOnly Property HasFontData As Boolean
             Get
                 Return FontData.IsSet
@@ -87,7 +87,6 @@ Namespace Infragistics.Win
         Public Property SizeInPoints As Single
         Public Property Underline As DefaultableBoolean
 
-        ''' <summary>True when any setting differs from its default.</summary>
         Friend ReadOnly Property IsSet As Boolean
             Get
                 Return Bold <> DefaultableBoolean.Default OrElse Underline <> DefaultableBoolean.Default OrElse BoldAsString IsNot Nothing OrElse Name IsNot Nothing OrElse SizeInPoints <> 0
@@ -153,8 +152,8 @@ Namespace Infragistics.Win
 
     ''' <summary>A part of a control on the screen; the grid answers ElementFromPoint with these.</summary>
     Public Class UIElement
-        Friend ParentElement As UIElement
-        Friend Grid As UltraWinGrid.UltraGrid
+        Friend ReadOnly ParentElement As UIElement
+        Friend ReadOnly Grid As UltraWinGrid.UltraGrid
 
         Friend Sub New(ByVal grid As UltraWinGrid.UltraGrid, ByVal parent As UIElement)
             Me.Grid = grid
@@ -163,7 +162,7 @@ Namespace Infragistics.Win
 
         ''' <summary>The innermost element at the point (in grid client coordinates), or Nothing outside.</summary>
         Public Function ElementFromPoint(ByVal p As Point) As UIElement
-            If Grid Is Nothing OrElse Not Grid.ClientRectangle.Contains(p) Then Return Nothing
+            If Not Grid.ClientRectangle.Contains(p) Then Return Nothing
             Dim header As UltraWinGrid.ColumnHeader = Grid.HeaderAt(p)
             If header IsNot Nothing Then Return New UltraWinGrid.HeaderUIElement(Grid, Me, header)
             Return Me
