@@ -19,7 +19,7 @@ Public Class RepMod
     Dim Totpgcols, TotGrncols As Integer
     Dim SNo As String
     ''' <summary>
-    ''' Tells the row and heading writers whether the previous call left wrapped text behind. False
+    ''' Tells the row writers whether the previous call left wrapped text behind. False
     ''' means the next line starts a new row and carries the serial number. True means a
     ''' continuation line with a blank serial slot. Each writer clears it after its last line, so it
     ''' is False between rows.
@@ -30,6 +30,11 @@ Public Class RepMod
     Public FilePath As String
     Dim colhead() As String
     Dim PageTotVal() As Double
+    ''' <summary>
+    ''' The page-total columns of the row being written. They join PageTotVal when the row's first
+    ''' line is placed, after any page break, so a row counts on the page that shows its values.
+    ''' </summary>
+    Dim RowTotVal() As Double
     Dim GrandTotVal() As Double
     Dim PagetotCol(), GrandTotcol() As String
     Dim PageTotPos() As String
@@ -477,7 +482,7 @@ Public Class RepMod
                         ' The total adds Val of the displayed text here, not the raw field. A
                         ' column blanked by ColSupress therefore adds 0 on repeat rows, and only
                         ' the first row of each group counts.
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + Val(IIf(String.IsNullOrEmpty(ColumnContent(type)), 0, ColumnContent(type)))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + Val(IIf(String.IsNullOrEmpty(ColumnContent(type)), 0, ColumnContent(type)))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
                 Next tabcnt
@@ -589,7 +594,7 @@ Public Class RepMod
                     If temp_rs(type).Name = PagetotCol(tabcnt) Then
                         ' These writers add the raw field value, with null as 0, not the formatted
                         ' text.
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + IIf(IsDBNull(temp_rs(type).Value), 0, temp_rs(type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
 
@@ -708,7 +713,7 @@ Public Class RepMod
                     End If
                     If temp_rs(type).Name = PagetotCol(tabcnt) Then
 
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + Val(IIf(String.IsNullOrEmpty(ColumnContent(type)), 0, ColumnContent(type)))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + Val(IIf(String.IsNullOrEmpty(ColumnContent(type)), 0, ColumnContent(type)))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
 
@@ -816,10 +821,12 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader80Col()
             End If
+            AddRowTotals()
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             PrintdetailContent80Col(ColArray, RepTitle, RepHeading)
         Else
+            AddRowTotals()
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             Exit Sub
@@ -900,7 +907,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
 
@@ -1026,12 +1033,14 @@ Public Class RepMod
                 pageNo = pageNo + 1
                 ReportHeader132Col()
             End If
+            AddRowTotals()
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
             ' Recurses once per extra wrapped line with the shortened ColArray. HasMoreContent is
             ' True by then, so the recursive call opens with a blank serial slot.
             PrintdetailContent132Col(ColArray, RepTitle, RepHeading)
         Else
+            AddRowTotals()
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 2
             Exit Sub
@@ -1041,9 +1050,11 @@ Public Class RepMod
     ''' <summary>
     ''' Heading rows wrap the same way as detail rows. "Debit" and "Credit" are right-aligned over
     ''' their amounts and every other heading is left-aligned. "Sno." appears in the serial slot on
-    ''' the first heading line only.
+    ''' the first heading line only. The heading's HasMoreContent is its own parameter, not the row
+    ''' writers' field, so a heading printed at a page break inside a wrapped row leaves that row's
+    ''' continuation state alone.
     ''' </summary>
-    Public Sub PrintHeadingContent(ByVal Colshead() As String)
+    Public Sub PrintHeadingContent(ByVal Colshead() As String, Optional ByVal HasMoreContent As Boolean = False)
         Dim TempStr, TempContents As String
         Dim index As Object
 
@@ -1095,7 +1106,7 @@ Public Class RepMod
         If HasMoreContent = True Then
             PrintLine(1, TempStr)
             lineNo = lineNo + 1
-            PrintHeadingContent(Colshead)
+            PrintHeadingContent(Colshead, HasMoreContent)
         Else
             PrintLine(1, TempStr)
             lineNo = lineNo + 2
@@ -1162,6 +1173,7 @@ Public Class RepMod
         End While
         ' The value and position arrays get one spare slot beyond the column count.
         ReDim Preserve PageTotVal(Totpgcols)
+        ReDim RowTotVal(Totpgcols)
         ReDim Preserve GrandTotVal(TotGrncols)
         ReDim Preserve PageTotPos(Totpgcols)
         ReDim Preserve GrandTotPos(TotGrncols)
@@ -1227,6 +1239,12 @@ Public Class RepMod
             Next i
         End If
 
+    End Sub
+    Private Sub AddRowTotals()
+        For i = 0 To Totpgcols - 1
+            PageTotVal(i) = PageTotVal(i) + RowTotVal(i)
+            RowTotVal(i) = 0
+        Next i
     End Sub
     Public Sub GrandTotPrint132col()
         Dim value As String
@@ -1328,7 +1346,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
                 Next tabcnt ' Page Total Variable Initialiser
@@ -1414,6 +1432,7 @@ Public Class RepMod
             pageNo = pageNo + 1
             ReportHeader80Col()
         End If
+        AddRowTotals()
         If HasMoreContent = True Then
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
@@ -1490,7 +1509,7 @@ Public Class RepMod
 
                 For tabcnt = 0 To Totpgcols - 1
                     If temp_rs(Type).Name = PagetotCol(tabcnt) Then
-                        PageTotVal(tabcnt) = PageTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
+                        RowTotVal(tabcnt) = RowTotVal(tabcnt) + IIf(IsDBNull(temp_rs(Type).Value), 0, temp_rs(Type))
                         PageTotPos(tabcnt) = Tempstr2
                     End If
                 Next tabcnt ' Page Total Variable Initialiser
@@ -1580,6 +1599,7 @@ Public Class RepMod
             pageNo = pageNo + 1
             ReportHeader132Col()
         End If
+        AddRowTotals()
         If HasMoreContent = True Then
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1

@@ -126,6 +126,37 @@ Public Class TextReportTests
     End Sub
 
     <Fact>
+    Public Sub PrintDetail132Col_PageTotalsCoverTheRowsOfTheirPageAndWrappedRowsKeepTheHeading()
+        ' Items of one, two and three words wrap to as many lines in a column of 8.
+        Dim rep As RepMod = NewReport("pages132.txt")
+        rep.ColHeadings = "Item_8;Sale Date_10;Qty_13;Amount_12"
+        rep.ReportHeader132Col()
+        rep.PrintDetail132Col(Sales("SELECT CASE c.SALE_ID WHEN 1 THEN a.ITEM_NAME WHEN 2 THEN a.ITEM_NAME + ' ' + b.ITEM_NAME " &
+                                    "ELSE a.ITEM_NAME + ' ' + b.ITEM_NAME + ' ' + c.ITEM_NAME END AS ITEM, a.SALE_DATE, a.QTY, a.AMOUNT " &
+                                    "FROM SALES a, SALES b, SALES c WHERE c.SALE_ID <= 3 ORDER BY a.SALE_ID, b.SALE_ID, c.SALE_ID"))
+        rep.PageTotPrint132col()
+        rep.GrandTotPrint132col()
+        rep.ReportFooter132Col()
+        Dim sPages() As String = String.Join(vbLf, Lines(rep)).Split(Chr(12))
+        Dim sSerials As New List(Of Integer)
+        Dim dPageTotals As Double = 0
+        For Each sPage As String In sPages
+            Dim dRows As Double = 0
+            For Each oRow As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(sPage, "^ {4}(\d+) .* (\d+\.\d\d) *$", Text.RegularExpressions.RegexOptions.Multiline)
+                sSerials.Add(CInt(oRow.Groups(1).Value))
+                dRows += CDbl(oRow.Groups(2).Value)
+            Next
+            Assert.Matches("(?m)^ {4}Sno\. {4}Item", sPage)
+            Dim dPageTotal As Double = CDbl(Text.RegularExpressions.Regex.Match(sPage, "Page Total : +([\d.]+)").Groups(1).Value)
+            Assert.Equal(dRows, dPageTotal, 2)
+            dPageTotals += dPageTotal
+        Next
+        Assert.True(sPages.Length >= 3)
+        Assert.Equal(Enumerable.Range(1, 75), sSerials)
+        Assert.Equal(CDbl(Text.RegularExpressions.Regex.Match(sPages.Last, "Grand Total : .* ([\d.]+) *$", Text.RegularExpressions.RegexOptions.Multiline).Groups(1).Value), dPageTotals, 2)
+    End Sub
+
+    <Fact>
     Public Sub PrintDetailSupp80Col_GivesTheNextSerialToEachNewGroup()
         Dim rep As RepMod = NewReport("supp80.txt")
         rep.PrintDetailSupp80Col(Sales("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY SALE_ID"))
