@@ -616,7 +616,7 @@ Partial Public Class frmSample
                 ascflg = False
                 RepFieldView(PassReportId, m_CatCod)
             End If
-            If FromDate <> "" And ToDate <> "" And ReportDateFltr <> "" Then
+            If FromDate <> "" And ToDate <> "" And m_DateFilterStr <> "" Then
                 Call FunDtinsFltr(FromDate, ToDate, ReportID, IsTime)
             End If
             If Trim(ReportFilter) <> "" And Trim(ReportDateFltr) <> "" Then

@@ -124,11 +124,16 @@ Public Class DateRangeTests
     End Sub
 
     <Fact>
-    Public Sub StoredDateFilter_IsWrittenAsDatesAndReadBackOnOpening()
+    Public Sub AppliedRange_IsStoredAndComesBackWhenTheReportIsOpenedAgain()
         Using oModals As New Modals
-            OpenReport(501).FunDtinsFltr("25-Dec-2025", "1/31/2026", 501)
-            Assert.Equal("'2025-Dec-25' And '2026-Jan-31'", Scalar("select mrff_value from med_report_field_filter where mrff_report_id = 501"))
             Dim frm As frmSample = OpenReport(501)
+            frm.FromDTPicker.Value = #12/25/2025#
+            frm.ToDTPicker.Value = #1/31/2026#
+            frm.btnApply.PerformClick()
+            Assert.Single(Text.RegularExpressions.Regex.Matches(frm.txtQuery.Text, "BETWEEN"))
+            frm.Close()
+            Assert.Equal("'2025-Dec-25' And '2026-Jan-31'", Scalar("select mrff_value from med_report_field_filter where mrff_report_id = 501"))
+            frm = OpenReport(501)
             Assert.Equal(Range(#12/25/2025#, #1/31/2026#), Range(frm))
             Assert.Equal("2,3,4 / Total Records : 3", Shown(frm))
             Assert.Empty(oModals.Messages)
