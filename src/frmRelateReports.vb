@@ -143,9 +143,9 @@ Public Class frmRelateReports
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
         ' The lookup offers only reports that are not yet linked from m_rptId. An empty LovFilter
-        ' means nothing was chosen.
+        ' (Escape) or one with no codes before "!#%&" (nothing ticked) means nothing was chosen.
         frmLOV.ShowLOV("Select mrb_name 'Report Name',mrb_id Code from med_report_base where mrb_id not in (Select mrr_related_reportid from Med_Related_Reports Where mrr_report_id = " & m_rptId & ") Order by 1", "Relate Reports", "N")
-        If frmLOV.LovFilter = "" Then Exit Sub
+        If frmLOV.LovFilter = "" Or frmLOV.LovFilter = "!#%&" Then Exit Sub
         Dim strLovFilter As String
         strLovFilter = frmLOV.LovFilter
         Dim arrLovFIlter() As String

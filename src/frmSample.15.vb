@@ -167,6 +167,8 @@ Errorhandler:
         ' A failed update is skipped and the remaining columns are still saved.
         On Error Resume Next
         With grdReport
+            ' An empty result leaves the grid unbound, with no columns to save.
+            If .DataSource Is Nothing Then Exit Function
             ' Clearing every group flag first means a column no longer grouped is reset; the loop
             ' below sets 1 only for current group-by columns.
             ExecuteQry("Update med_report_field set mrf_group = 0 where mrf_report_id = " & Val(m_ReportId) & "")

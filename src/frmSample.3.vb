@@ -494,8 +494,8 @@ Partial Public Class frmSample
 
         With grdReport
             .Left = 3
-            .Top = IIf(grdFilter.Visible, grdFilter.Height, 0) + lblTitle.Height + ToolStrip1.Height + 5
-            .Height = Me.Height - IIf(grdFilter.Visible, grdFilter.Height, 0) - (StatusStrip1.Height + lblTitle.Height + ToolStrip1.Height) - 40
+            .Top = IIf(grdFilter.Visible, grdFilter.Height, IIf(m_DateFilter <> "", pnlApplyFilter.Height + grpDate.Height + 2, 0)) + lblTitle.Height + ToolStrip1.Height + 5
+            .Height = Me.Height - IIf(grdFilter.Visible, grdFilter.Height, IIf(m_DateFilter <> "", pnlApplyFilter.Height + grpDate.Height + 2, 0)) - (StatusStrip1.Height + lblTitle.Height + ToolStrip1.Height) - 40
             .Width = Me.Width - 10
         End With
 
@@ -638,6 +638,7 @@ Partial Public Class frmSample
                     grdFilter.Focus()
                 End If
             Case e.Control And Keys.F5
+                FilterQry = LinkingCondition
                 LoadReport(ReportID)
         End Select
     End Sub

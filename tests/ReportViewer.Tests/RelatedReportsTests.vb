@@ -57,6 +57,16 @@ Public Class RelatedReportsTests
     End Sub
 
     <Fact>
+    Public Sub Add_WithNothingTicked_LinksNothing()
+        Dim frm = Opened(Of frmRelateReports)(OpenReport(701).mnuRelatedReports)
+        Using oModals As New Modals(Sub(oLov) Tick(oLov))
+            frm.cmdAdd.PerformClick()
+            Assert.Empty(oModals.Messages)
+        End Using
+        Assert.Equal(2L, Links())
+    End Sub
+
+    <Fact>
     Public Sub Delete_UnlinksBothWays()
         Dim frm = Opened(Of frmRelateReports)(OpenReport(702).mnuRelatedReports)
         frm.lstReports.SelectedIndex = 0

@@ -92,9 +92,20 @@ Public Class ReportWindowTests
     End Sub
 
     <Fact>
+    Public Sub DateColumnWithoutLookupFilters_GridAndApplyStayClearOfTheDatePanel()
+        Using New Modals
+            Dim frm As frmSample = OpenReport(501)
+            Assert.False(frm.grdFilter.Visible)
+            Assert.InRange(frm.grdReport.Top, frm.grpDate.Bottom, Integer.MaxValue)
+            Assert.InRange(frm.btnApply.Top, frm.lblTitle.Bottom, frm.grdReport.Top - frm.btnApply.Height)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CtrlF5_LoadsTheReportAgain()
         Dim frm As frmSample = OpenReport(201)
         Pick(frm, "Bharat Stores")
+        frm.btnApply.PerformClick()
         Scalar("INSERT INTO ORDER_BOOK VALUES (6, 'P3', 'Crown Mart', CAST(getdate() AS date), 1, 500.00)")
         Using oModals As New Modals
             Press(frm, Keys.Control Or Keys.F5)
@@ -118,6 +129,18 @@ Public Class ReportWindowTests
             sSaved.Add(Scalar("SELECT mrf_column + ' ' + str(mrf_width) + str(mrf_hide) + str(mrf_group) FROM med_report_field WHERE mrf_report_id = 201 AND mrf_column = '" & sColumn & "'"))
         Next
         Assert.Equal({"O.PARTY_NAME 20 0 1", "O.ORDER_DATE 14 0 1", "O.ORDER_NO 8 1 0", "O.QTY 6 1 0", "O.AMOUNT 20 0 0"}, sSaved.Select(Function(s) Text.RegularExpressions.Regex.Replace(s, " +", " ")))
+    End Sub
+
+    <Fact>
+    Public Sub Close_WithNoRowsShown_KeepsTheStoredGrouping()
+        Dim frm As frmSample = OpenReport(201)
+        frm.FromDTPicker.Value = Today.AddDays(-1)
+        frm.ToDTPicker.Value = Today.AddDays(-1)
+        frm.btnApply.PerformClick()
+        Assert.Equal("Total Records : 0", frm.stsbarRecords.Text)
+        Press(frm, Keys.Escape)
+        Assert.True(frm.IsDisposed)
+        Assert.Equal(True, Scalar("SELECT mrf_group FROM med_report_field WHERE mrf_report_id = 201 AND mrf_column = 'O.PARTY_NAME'"))
     End Sub
 
     <Fact>
