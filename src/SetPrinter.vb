@@ -7,20 +7,20 @@ Public Class SetPrinter
 
 
     Private Structure OSVERSIONINFO
-        Dim dwOSVersionInfoSize As Long
-        Dim dwMajorVersion As Long
-        Dim dwMinorVersion As Long
-        Dim dwBuildNumber As Long
-        Dim dwPlatformId As Long
-        Dim szCSDVersion As String  '  Maintenance string for PSS usage
+        Dim dwOSVersionInfoSize As Integer
+        Dim dwMajorVersion As Integer
+        Dim dwMinorVersion As Integer
+        Dim dwBuildNumber As Integer
+        Dim dwPlatformId As Integer
+        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=128)> Dim szCSDVersion As String  '  Maintenance string for PSS usage
     End Structure
 
     Private Structure PRINTER_INFO_5
         Dim pPrinterName As String
         Dim pPortName As String
-        Dim Attributes As Long
-        Dim DeviceNotSelectedTimeout As Long '  / transmission retry timeout
-        Dim TransmissionRetryTimeout As Long
+        Dim Attributes As Integer
+        Dim DeviceNotSelectedTimeout As Integer '  / transmission retry timeout
+        Dim TransmissionRetryTimeout As Integer
     End Structure
 
     Private Structure DEVMODE
@@ -59,9 +59,9 @@ Public Class SetPrinter
     End Structure
 
     Private Structure PRINTER_DEFAULTS
-        Dim pDatatype As Long
-        Dim pDevMode As DEVMODE
-        Dim DesiredAccess As Long
+        Dim pDatatype As IntPtr
+        Dim pDevMode As IntPtr
+        Dim DesiredAccess As Integer
     End Structure
 
     Private Structure DOC_INFO_1
@@ -81,7 +81,7 @@ Public Class SetPrinter
     Private Const CCHDEVICENAME As Integer = 32
     Private Const CCHFORMNAME As Integer = 32
 
-    Private Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As Integer, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Long) As Long
+    Private Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer) As Integer
 
     Private Const STANDARD_RIGHTS_REQUIRED As Integer = 983040
     Private Const PRINTER_ACCESS_ADMINISTER As Integer = 4
@@ -89,25 +89,27 @@ Public Class SetPrinter
     Private Const PRINTER_ALL_ACCESS As Integer = (STANDARD_RIGHTS_REQUIRED Or PRINTER_ACCESS_ADMINISTER Or PRINTER_ACCESS_USE)
     Private Const PRINTER_ATTRIBUTE_DEFAULT As Integer = 4
 
-    Private Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByVal phPrn As Long, ByVal pDefault As Integer) As Long
-    Private Declare Function StartDocPrinter Lib "winspool.drv" Alias "StartDocPrinterA" (ByVal hPrn As Long, ByVal Level As Long, ByVal pDocInfo As DOC_INFO_1) As Long
-    Private Declare Function StartPagePrinter Lib "winspool.drv" Alias "StartPagePrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function WritePrinter Lib "winspool.drv" Alias "WritePrinter" (ByVal hPrn As Long, ByVal pBuf As Integer, ByVal cdBuf As Long, ByVal pcWritten As Long) As Long
-    Private Declare Function EndPagePrinter Lib "winspool.drv" Alias "EndPagePrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function EndDocPrinter Lib "winspool.drv" Alias "EndDocPrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function ClosePrinter Lib "winspool.drv" Alias "ClosePrinter" (ByVal hPrn As Long) As Long
+    Private Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByRef phPrn As IntPtr, ByVal pDefault As IntPtr) As Integer
+    Private Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByRef phPrn As IntPtr, ByRef pDefault As PRINTER_DEFAULTS) As Integer
+    Private Declare Function StartDocPrinter Lib "winspool.drv" Alias "StartDocPrinterA" (ByVal hPrn As IntPtr, ByVal Level As Integer, ByRef pDocInfo As DOC_INFO_1) As Integer
+    Private Declare Function StartPagePrinter Lib "winspool.drv" Alias "StartPagePrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function WritePrinter Lib "winspool.drv" Alias "WritePrinter" (ByVal hPrn As IntPtr, ByVal pBuf As Byte(), ByVal cdBuf As Integer, ByRef pcWritten As Integer) As Integer
+    Private Declare Function EndPagePrinter Lib "winspool.drv" Alias "EndPagePrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function EndDocPrinter Lib "winspool.drv" Alias "EndDocPrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function ClosePrinter Lib "winspool.drv" Alias "ClosePrinter" (ByVal hPrn As IntPtr) As Integer
 #End Region
 
 
     Public Event MessageNavigateTo(ByVal Msg As String, ByVal Length As Integer)
 #Region "Win API"
 
-    Private Declare Function WriteProfileString Lib "kernel32" Alias "WriteProfileStringA" (ByVal lpszSection As String, ByVal lpszKeyName As String, ByVal lpszString As String) As Long
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As Long, ByVal wMsg As Long, ByVal wParam As Long, ByVal lParam As String) As Long
-    Private Declare Function GetVersionExA Lib "kernel32" Alias "GetVersionExA" (ByVal lpVersionInformation As OSVERSIONINFO) As Integer
-    Private Declare Function SetPrinter Lib "winspool.drv" Alias "SetPrinterA" (ByVal hPrinter As Long, ByVal Level As Long, ByVal pPrinter As Integer, ByVal Command As Long) As Long
-    Private Declare Function GetPrinter Lib "winspool.drv" Alias "GetPrinterA" (ByVal hPrinter As Long, ByVal Level As Long, ByVal pPrinter As Integer, ByVal cbBuf As Long, ByVal pcbNeeded As Long) As Long
-    Private Declare Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As String, ByVal lpString2 As Integer) As Long
+    Private Declare Function WriteProfileString Lib "kernel32" Alias "WriteProfileStringA" (ByVal lpszSection As String, ByVal lpszKeyName As String, ByVal lpszString As String) As Integer
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As String) As IntPtr
+    Private Declare Function GetVersionExA Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
+    Private Declare Function SetPrinter Lib "winspool.drv" Alias "SetPrinterA" (ByVal hPrinter As IntPtr, ByVal Level As Integer, ByRef pPrinter As PRINTER_INFO_5, ByVal Command As Integer) As Integer
+    Private Declare Function GetPrinter Lib "winspool.drv" Alias "GetPrinterA" (ByVal hPrinter As IntPtr, ByVal Level As Integer, ByVal pPrinter As IntPtr(), ByVal cbBuf As Integer, ByRef pcbNeeded As Integer) As Integer
+    Private Declare Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As String, ByVal lpString2 As IntPtr) As IntPtr
+    Private Declare Function lstrlen Lib "kernel32" Alias "lstrlenA" (ByVal lpString As IntPtr) As Integer
     Private Declare Function GetLastError Lib "kernel32" () As Long
 #End Region
     ''' <summary>
@@ -116,7 +118,7 @@ Public Class SetPrinter
     Private Function PtrCtoVbString(ByVal Add As Long) As String
         Dim sTemp As String
         Dim Res As Long
-        sTemp = ""
+        sTemp = Space(lstrlen(Add) + 1)
         Res = lstrcpy(sTemp, Add)
         If InStr(1, sTemp, Chr(0)) = 0 Then
             PtrCtoVbString = ""
@@ -158,7 +160,7 @@ Public Class SetPrinter
         Dim Res As Long
 
         Dim pInfo As PRINTER_INFO_5
-        Dim pPrinterInfo As Object
+        Dim pPrinterInfo() As IntPtr
 
 
         ' An empty name is refused here, so nothing is opened.
@@ -170,7 +172,7 @@ Public Class SetPrinter
         pDefault.pDatatype = 0
         pDefault.DesiredAccess = PRINTER_ALL_ACCESS
 
-        Res = OpenPrinter(DeviceName, hPrn, Convert.ToInt32(pDefault))
+        Res = OpenPrinter(DeviceName, hPrn, pDefault)
         If Res = 0 Then
             Win95SetDefaultPrinter = False
             Exit Function
@@ -178,11 +180,12 @@ Public Class SetPrinter
 
         ' The first call passes a zero-size buffer only to learn the needed size in pcbNeeded. Its
         ' failure result is expected and ignored.
-        Res = GetPrinter(hPrn, 5, 0, 0, pcbNeeded)
+        Res = GetPrinter(hPrn, 5, Nothing, 0, pcbNeeded)
         ReDim pPrinterInfo(pcbNeeded \ 4)
 
-        Res = GetPrinter(hPrn, 5, pPrinterInfo(0), pcbNeeded, pcbNeeded)
+        Res = GetPrinter(hPrn, 5, pPrinterInfo, pcbNeeded, pcbNeeded)
         If Res = 0 Then
+            ClosePrinter(hPrn)
             Win95SetDefaultPrinter = False
             Exit Function
         End If
@@ -198,8 +201,9 @@ Public Class SetPrinter
         ' Attributes is replaced by the default flag alone. The value read above is not kept.
         pInfo.Attributes = PRINTER_ATTRIBUTE_DEFAULT
 
-        Res = SetPrinter(hPrn, 5, Convert.ToInt32(pInfo), 0)
+        Res = SetPrinter(hPrn, 5, pInfo, 0)
         If Res = 0 Then
+            ClosePrinter(hPrn)
             Win95SetDefaultPrinter = False
             Exit Function
         End If
@@ -352,11 +356,11 @@ Public Class SetPrinter
         Dim hPrn As Long
         Dim pcbNeeded As Long
         Dim pDefault As PRINTER_DEFAULTS
-        Dim pPrinterInfo As Object
+        Dim pPrinterInfo() As IntPtr
         Dim _strDefaultPrinter As String
         _strDefaultPrinter = m_sCurrPrinterDevName
         pDefault.DesiredAccess = PRINTER_ALL_ACCESS
-        Res = OpenPrinter(_strDefaultPrinter, hPrn, Convert.ToInt32(pDefault))
+        Res = OpenPrinter(_strDefaultPrinter, hPrn, pDefault)
         '(uses PRINTER_INFO_2 structure)
 
         If Res = 0 Then
@@ -364,9 +368,10 @@ Public Class SetPrinter
             Exit Function
         End If
 
-        Res = GetPrinter(hPrn, 2, 0, 0, pcbNeeded)
+        Res = GetPrinter(hPrn, 2, Nothing, 0, pcbNeeded)
         ReDim pPrinterInfo(pcbNeeded \ 4)
-        Res = GetPrinter(hPrn, 2, pPrinterInfo(0), pcbNeeded, pcbNeeded)
+        Res = GetPrinter(hPrn, 2, pPrinterInfo, pcbNeeded, pcbNeeded)
+        ClosePrinter(hPrn)
 
         If Res = 0 Then
             GetPortName = False
@@ -400,10 +405,10 @@ Public Class SetPrinter
         ReDim binVals(lngStreamLength)
 
         For count = 1 To Len(strCurrBuf)
-            binVals(count) = Asc(Mid(strCurrBuf, count, 1))
+            binVals(count - 1) = Asc(Mid(strCurrBuf, count, 1))
         Next count
 
-        WritePrinter(hPrn, binVals(1), Len(strCurrBuf), numBytes)
+        WritePrinter(hPrn, binVals, Len(strCurrBuf), numBytes)
         Exit Sub
 Error1:
         MsgBox(Err.Description)
@@ -414,7 +419,7 @@ Error1:
     ''' The RAW datatype sends bytes to the device unchanged, with no driver rendering. A document
     ''' and a page are started here; ClosePrn must end them.
     ''' </summary>
-    Sub OpenPrn(ByVal PHandle As Long, ByVal PrnName As String, Optional ByVal AppName As String = "")
+    Sub OpenPrn(ByRef PHandle As Long, ByVal PrnName As String, Optional ByVal AppName As String = "")
         On Error GoTo Error1
         Dim PInfo As DOC_INFO_1
         Dim hPrn As Long

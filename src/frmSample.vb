@@ -24,7 +24,7 @@ Partial Public Class frmSample
     Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Int32
     ''' <summary>
     ''' SendMessage is declared twice and the two differ only in parameter types. Calls with Integer
-    ''' arguments bind to this Int32 form; Long arguments bind to the form declared below.
+    ''' arguments bind to this Int32 form; IntPtr handles bind to the form declared below.
     ''' </summary>
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Int32, ByVal wMsg As Int32, ByVal wParam As Int32, ByVal lParam As String) As Int32
     ''' <summary>
@@ -38,7 +38,7 @@ Partial Public Class frmSample
     ''' </summary>
     Private Declare Function WriteProfileString Lib "kernel32" Alias "WriteProfileStringA" (ByVal lpszSection As String, ByVal lpszKeyName As String, ByVal lpszString As String) As Long
     Public Declare Auto Function SetPrinter Lib "winspool.drv" Alias "SetPrinterA" (ByVal hPrinter As Long, ByVal Level As Long, ByVal pPrinter As Integer, ByVal Command As Long) As Long
-    Private Declare Function GetPrinter Lib "winspool.drv" Alias "GetPrinterA" (ByVal hPrinter As Long, ByVal Level As Long, ByVal pPrinter As Integer, ByVal cbBuf As Long, ByVal pcbNeeded As Long) As Long
+    Private Declare Function GetPrinter Lib "winspool.drv" Alias "GetPrinterA" (ByVal hPrinter As IntPtr, ByVal Level As Integer, ByVal pPrinter As IntPtr, ByVal cbBuf As Integer, ByRef pcbNeeded As Integer) As Integer
 
     ''' <summary>
     ''' Before the call, the OSVERSIONINFO argument must have its dwOSVersionInfoSize field set to
@@ -50,38 +50,38 @@ Partial Public Class frmSample
     ''' enough to hold the source and its terminator.
     ''' </summary>
     Private Declare Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As String, ByVal lpString2 As Integer) As Long
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As Long, ByVal wMsg As Long, ByVal wParam As Long, ByVal lParam As String) As Long
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As String) As IntPtr
     Private Declare Function GetDesktopWindow Lib "user32" () As Long
     ''' <summary>
     ''' ShellExecute returns a value greater than 32 on success. A value of 32 or less is an error
     ''' code, not a handle.
     ''' </summary>
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As IntPtr, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As IntPtr
     ''' <summary>
     ''' GetProfileString copies into the string passed as lpReturnedString, so that string must
     ''' already be at least nSize characters long. The return value is the number of characters
     ''' copied.
     ''' </summary>
-    Public Declare Auto Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As Integer, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Long) As Long
-    Private Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByVal phPrn As Long, ByVal pDefault As Integer) As Long
+    Public Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer) As Integer
+    Private Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByRef phPrn As IntPtr, ByVal pDefault As IntPtr) As Integer
     ''' <summary>
     ''' The spooler calls below must run in this order: OpenPrinter, StartDocPrinter,
     ''' StartPagePrinter, WritePrinter, EndPagePrinter, EndDocPrinter, ClosePrinter. Each Start
     ''' needs its matching End, and the handle from OpenPrinter must be released with ClosePrinter
     ''' even when a step fails.
     ''' </summary>
-    Private Declare Function StartDocPrinter Lib "winspool.drv" Alias "StartDocPrinterA" (ByVal hPrn As Long, ByVal Level As Long, ByVal pDocInfo As DOC_INFO_1) As Long
-    Private Declare Function StartPagePrinter Lib "winspool.drv" Alias "StartPagePrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function WritePrinter Lib "winspool.drv" Alias "WritePrinter" (ByVal hPrn As Long, ByVal pBuf As Integer, ByVal cdBuf As Long, ByVal pcWritten As Long) As Long
-    Private Declare Function EndPagePrinter Lib "winspool.drv" Alias "EndPagePrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function EndDocPrinter Lib "winspool.drv" Alias "EndDocPrinter" (ByVal hPrn As Long) As Long
-    Private Declare Function ClosePrinter Lib "winspool.drv" Alias "ClosePrinter" (ByVal hPrn As Long) As Long
+    Private Declare Function StartDocPrinter Lib "winspool.drv" Alias "StartDocPrinterA" (ByVal hPrn As IntPtr, ByVal Level As Integer, ByRef pDocInfo As DOC_INFO_1) As Integer
+    Private Declare Function StartPagePrinter Lib "winspool.drv" Alias "StartPagePrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function WritePrinter Lib "winspool.drv" Alias "WritePrinter" (ByVal hPrn As IntPtr, ByVal pBuf As Byte(), ByVal cdBuf As Integer, ByRef pcWritten As Integer) As Integer
+    Private Declare Function EndPagePrinter Lib "winspool.drv" Alias "EndPagePrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function EndDocPrinter Lib "winspool.drv" Alias "EndDocPrinter" (ByVal hPrn As IntPtr) As Integer
+    Private Declare Function ClosePrinter Lib "winspool.drv" Alias "ClosePrinter" (ByVal hPrn As IntPtr) As Integer
 
     ''' <summary>
     ''' GetTickCount counts milliseconds since the system started and wraps to zero about every 49.7
     ''' days. An end tick minus a start tick spanning a wrap does not give the elapsed time.
     ''' </summary>
-    Private Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Long
+    Private Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As UInteger
 
 #End Region
 
