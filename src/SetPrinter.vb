@@ -346,6 +346,15 @@ Public Class SetPrinter
         SetPrinterAsDefault(m_sPrevPrinterDevName)
     End Sub
 
+    Public Sub New()
+        Class_Initialize()
+    End Sub
+
+    Protected Overrides Sub Finalize()
+        Class_Terminate()
+        MyBase.Finalize()
+    End Sub
+
 
     ''' <summary>
     ''' This opens the printer this class last made default, which is not necessarily the system
