@@ -1334,6 +1334,7 @@ Public Class RepMod
                     temp_rs(Type).type = adDecimal Or temp_rs(Type).type = adVarNumeric Or temp_rs(Type).type = adNumeric Then
                     If temp_rs(Type).NumericScale > 0 Then
                         ColumnContent(Type) = IIf((Type > 0), FormatText(temp_rs(Type), 11, 2), GroupVal)
+                    Else : ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)
                     End If
                 Else
                     ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)
@@ -1497,6 +1498,7 @@ Public Class RepMod
                     temp_rs(Type).type = adDecimal Or temp_rs(Type).type = adVarNumeric Or temp_rs(Type).type = adNumeric Then
                     If temp_rs(Type).NumericScale > 0 Then
                         ColumnContent(Type) = IIf((Type > 0), FormatText(temp_rs(Type), 11, 2), GroupVal)
+                    Else : ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)
                     End If
                 Else
                     ColumnContent(Type) = IIf((Type > 0), IIf(IsDBNull(temp_rs(Type).Value), "", temp_rs(Type)), GroupVal)

@@ -173,6 +173,17 @@ Public Class TextReportTests
     End Sub
 
     <Fact>
+    Public Sub PrintGroup132Col_PrintsEveryRowAndAWholeNumberAsStored()
+        Dim rep As RepMod = NewReport("group132.txt")
+        rep.PrintGroup132Col(Sales("SELECT ITEM_NAME, SALE_DATE, CAST(QTY AS decimal(10,0)) AS QTY, AMOUNT FROM SALES ORDER BY ITEM_NAME, SALE_ID"))
+        Assert.Equal({Row("1", "Apple", CStr(#12/20/2025#), "2".PadRight(13), "100.00".PadRight(12)),
+                      Row(" ", " ", CStr(#1/5/2026#), "3".PadRight(13), "150.00".PadRight(12)),
+                      Row("2", "Banana", CStr(#12/31/2025#), "1".PadRight(13), "40.50".PadRight(12)),
+                      Row(" ", " ", CStr(#2/2/2026#), "4".PadRight(13), "60.00".PadRight(12)),
+                      Row("3", "Cherry", CStr(#1/20/2026#), "5".PadRight(13), "75.25".PadRight(12))}, Lines(rep))
+    End Sub
+
+    <Fact>
     Public Sub GetFieldFilter_TellsWhetherAReportHasAQuickDateFlag()
         Assert.True(GetFieldFilter(1001))
         Assert.False(GetFieldFilter(101))
