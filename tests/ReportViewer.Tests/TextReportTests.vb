@@ -157,6 +157,19 @@ Public Class TextReportTests
     End Sub
 
     <Fact>
+    Public Sub PrintDetail80Col_KeepsTheRestOfARowWrappedAtAPageBreak()
+        Dim rep As RepMod = NewReport("wrap80.txt")
+        rep.ColHeadings = "Item_8;Sale Date_10;Qty_13;Amount_12"
+        rep.ReportHeader80Col()
+        rep.lineNo = 56
+        rep.PrintDetail80Col(Sales("SELECT ITEM_NAME + ' ' + ITEM_CODE + ' ' + ITEM_NAME AS ITEM, SALE_DATE, QTY, AMOUNT FROM SALES WHERE SALE_ID = 1"))
+        Dim sLines() As String = Lines(rep)
+        Assert.Equal(2, rep.pageNo)
+        Assert.Equal({Space(4) & "1".PadRight(6) & Space(2) & "Apple".PadRight(8) & Space(2) & "20/12/2025" & Space(2) & "2".PadLeft(13) & Space(2) & "100.00".PadLeft(12) & Space(2),
+                      Space(12) & "A1 Apple" & Space(43)}, sLines.Skip(sLines.Length - 2))
+    End Sub
+
+    <Fact>
     Public Sub PrintDetailSupp80Col_GivesTheNextSerialToEachNewGroup()
         Dim rep As RepMod = NewReport("supp80.txt")
         rep.PrintDetailSupp80Col(Sales("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY SALE_ID"))
