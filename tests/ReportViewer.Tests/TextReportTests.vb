@@ -157,6 +157,19 @@ Public Class TextReportTests
     End Sub
 
     <Fact>
+    Public Sub PrintDetail80Col_KeepsTheRestOfARowWrappedAtAPageBreak()
+        Dim rep As RepMod = NewReport("wrap80.txt")
+        rep.ColHeadings = "Item_8;Sale Date_10;Qty_13;Amount_12"
+        rep.ReportHeader80Col()
+        rep.lineNo = 56
+        rep.PrintDetail80Col(Sales("SELECT ITEM_NAME + ' ' + ITEM_CODE + ' ' + ITEM_NAME AS ITEM, SALE_DATE, QTY, AMOUNT FROM SALES WHERE SALE_ID = 1"))
+        Dim sLines() As String = Lines(rep)
+        Assert.Equal(2, rep.pageNo)
+        Assert.Equal({Space(4) & "1".PadRight(6) & Space(2) & "Apple".PadRight(8) & Space(2) & "20/12/2025" & Space(2) & "2".PadLeft(13) & Space(2) & "100.00".PadLeft(12) & Space(2),
+                      Space(12) & "A1 Apple" & Space(43)}, sLines.Skip(sLines.Length - 2))
+    End Sub
+
+    <Fact>
     Public Sub PrintDetailSupp80Col_GivesTheNextSerialToEachNewGroup()
         Dim rep As RepMod = NewReport("supp80.txt")
         rep.PrintDetailSupp80Col(Sales("SELECT ITEM_NAME, SALE_DATE, QTY, AMOUNT FROM SALES ORDER BY SALE_ID"))
@@ -170,6 +183,17 @@ Public Class TextReportTests
         Assert.Equal({Row("1", "Apple", CStr(#12/20/2025#), "2".PadLeft(13), "100.00".PadRight(12)),
                       Row(" ", " ", CStr(#1/5/2026#), "3".PadLeft(13), "150.00".PadRight(12)),
                       Row("2", "Banana", CStr(#12/31/2025#), "1".PadLeft(13), "40.50".PadRight(12))}, Lines(rep).Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub PrintGroup132Col_PrintsEveryRowAndAWholeNumberAsStored()
+        Dim rep As RepMod = NewReport("group132.txt")
+        rep.PrintGroup132Col(Sales("SELECT ITEM_NAME, SALE_DATE, CAST(QTY AS decimal(10,0)) AS QTY, AMOUNT FROM SALES ORDER BY ITEM_NAME, SALE_ID"))
+        Assert.Equal({Row("1", "Apple", CStr(#12/20/2025#), "2".PadRight(13), "100.00".PadRight(12)),
+                      Row(" ", " ", CStr(#1/5/2026#), "3".PadRight(13), "150.00".PadRight(12)),
+                      Row("2", "Banana", CStr(#12/31/2025#), "1".PadRight(13), "40.50".PadRight(12)),
+                      Row(" ", " ", CStr(#2/2/2026#), "4".PadRight(13), "60.00".PadRight(12)),
+                      Row("3", "Cherry", CStr(#1/20/2026#), "5".PadRight(13), "75.25".PadRight(12))}, Lines(rep))
     End Sub
 
     <Fact>
