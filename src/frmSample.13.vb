@@ -185,10 +185,10 @@ Partial Public Class frmSample
                 Match = False
             End If
         ElseIf m_searchInfo.searchContent = SearchContentEnum.StartOfField Then
-            ' When the search text is at least as long as the cell, the cell is compared with the
-            ' start of the search text. So "ABC" matches a cell holding "AB".
+            ' When the search text is at least as long as the cell, only a cell equal to it starts
+            ' with it. So "ABC" does not match a cell holding "AB", nor does an empty cell.
             If userString.Length >= cellValue.Length Then
-                If userString.Substring(0, cellValue.Length) = cellValue Then
+                If userString = cellValue Then
                     Match = True
                 Else
                     Match = False
@@ -254,7 +254,7 @@ Partial Public Class frmSample
 
 
     Private Sub grdReport_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdReport.KeyDown
-        If e.KeyCode = Keys.Enter Then
+        If e.KeyCode = Keys.Enter AndAlso Not grdReport.ActiveCell Is Nothing Then
             ' Enter passes the active cell's displayed text, not its underlying value, to
             ' ReportNavigation.
             ReportNavigation(grdReport.ActiveCell.Text)

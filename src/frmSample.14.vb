@@ -95,7 +95,7 @@ Partial Public Class frmSample
                         ' row's value in quotes. Mid starts there so ps(0) is that section. If no
                         ' section has the value, nothing opens.
                         If InStr(Temp, """" & grdReport.ActiveRow.Cells(plst(fndCnt) - 1).Text & """") Then
-                            Temp = Mid(Temp, InStr(Temp, grdReport.ActiveRow.Cells(plst(fndCnt) - 1).Text))
+                            Temp = Mid(Temp, InStr(Temp, """" & grdReport.ActiveRow.Cells(plst(fndCnt) - 1).Text & """"))
                             ps = Split(Temp, "#")
                         Else
                             Exit Sub
@@ -271,8 +271,9 @@ Partial Public Class frmSample
                                         VrblValue(i) = String.Format("{0:yyyy/MMM/dd}", CDate(VrblValue(i)))
                                     End If
                                     condt(n) = Replace(condt(n), "$" & x(i), Replace(VrblValue(i), "'", "''"))
-                                    ' When several groups match, the last one filled wins.
-                                    sLinkWhere = CStr(condt(n))
+                                    ' A group is taken once its last name matched. When several
+                                    ' groups match, the last one filled wins.
+                                    If i = UBound(x) Then sLinkWhere = CStr(condt(n))
                                 Else
                                     Exit For
                                 End If

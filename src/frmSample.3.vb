@@ -564,6 +564,7 @@ Partial Public Class frmSample
 
         FilterQry = ""
         FilterQry = GetReportFilters()
+        If rbtnApply.Checked AndAlso CheckDateValues() Then Exit Sub
         CreateReportSql(ReportID)
 
         DesignQueries("")

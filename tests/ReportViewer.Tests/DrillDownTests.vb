@@ -58,10 +58,24 @@ Public Class DrillDownTests
 
     <Fact>
     Public Sub LinkWithSections_OpensTheSectionOfTheRowsValue()
-        Scalar("UPDATE med_report_field SET mrf_link = '$(S.ITEM_NAME)==""Cherry""=902&Sales Lines&ITEM=$(S.ITEM_NAME)#$(S.ITEM_NAME)==""Apple""=902&Sales Lines&ITEM=$(S.ITEM_NAME)' WHERE mrf_report_id = 901 AND mrf_title = 'Item'")
+        ' "Apple" is also in the Cherry section's report name.
+        Scalar("UPDATE med_report_field SET mrf_link = '$(S.ITEM_NAME)==""Cherry""=902&Apple and Cherry Lines&ITEM=$(S.ITEM_NAME)#$(S.ITEM_NAME)==""Apple""=902&Sales Lines&ITEM=$(S.ITEM_NAME)' WHERE mrf_report_id = 901 AND mrf_title = 'Item'")
         Dim frm As frmSample = ItemTotals(False)
         Assert.Null(ClickCell(frm, "Banana", "ITEM"))
-        Assert.Equal({"1", "3"}, Sales(ClickCell(frm, "Apple", "ITEM")))
+        Using New Modals
+            Assert.Equal({"1", "3"}, Sales(ClickCell(frm, "Apple", "ITEM")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LinkParameters_TakeTheLastGroupWhoseNamesAllMatch()
+        ' A later group of three names of which only the first two are the link's is passed over.
+        Scalar("UPDATE med_report_base SET Mrb_Param_List = Mrb_Param_List + '#ITEM,FROMDATE,UPTO', " &
+               "Mrb_Param_Condition = Mrb_Param_Condition + '#S.ITEM_NAME = ''$ITEM'' AND S.SALE_DATE BETWEEN ''$FROMDATE'' AND ''$UPTO''' WHERE mrb_id = 902")
+        Using oModals As New Modals
+            Assert.Equal({"1"}, Sales(ClickCell(ItemTotals(True), "Apple", "AMOUNT")))
+            Assert.Empty(oModals.Messages)
+        End Using
     End Sub
 
     <Fact>

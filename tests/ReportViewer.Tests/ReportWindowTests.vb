@@ -92,6 +92,26 @@ Public Class ReportWindowTests
     End Sub
 
     <Fact>
+    Public Sub Apply_WithFromAfterTo_SaysSoAndLeavesTheReportAsItWas()
+        Dim frm As frmSample = OpenReport(201)
+        Pick(frm, "Bharat Stores")
+        frm.FromDTPicker.Value = Today.AddDays(1)
+        Using oModals As New Modals
+            frm.btnApply.PerformClick()
+            Assert.Equal({"Please Give Proper Date"}, oModals.Messages)
+        End Using
+        Assert.Equal("Asha Traders:12.50,Asha Traders:30.00,Bharat Stores:7.25", Shown(frm))
+    End Sub
+
+    <Fact>
+    Public Sub EnterOnARowWithoutAnActiveCell_DoesNothing()
+        Dim frm As frmSample = OpenReport(201)
+        frm.grdReport.ActiveRow = frm.grdReport.Rows(0)
+        Press(frm.grdReport, Keys.Enter)
+        Assert.Same(frm.grdReport.Rows(0), frm.grdReport.ActiveRow)
+    End Sub
+
+    <Fact>
     Public Sub DateColumnWithoutLookupFilters_GridAndApplyStayClearOfTheDatePanel()
         Using New Modals
             Dim frm As frmSample = OpenReport(501)

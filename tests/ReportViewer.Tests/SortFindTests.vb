@@ -74,8 +74,11 @@ Public Class SortFindTests
         Using oModals As New Modals
             Find(oReport, "an", frmSample.SearchDirectionEnum.Down, frmSample.SearchContentEnum.WholeField)
             Find(oReport, "apple", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.WholeField, True)
-            Assert.Equal(2, oModals.Messages.Count)
+            ' No cell starts with a text longer than the cell.
+            Find(oReport, "Bananas", frmSample.SearchDirectionEnum.All, frmSample.SearchContentEnum.StartOfField)
+            Assert.Equal(3, oModals.Messages.Count)
             Assert.Contains("The search item 'apple' was not found", oModals.Messages(1))
+            Assert.Contains("The search item 'Bananas' was not found", oModals.Messages(2))
         End Using
     End Sub
 
