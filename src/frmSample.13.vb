@@ -511,7 +511,7 @@ Partial Public Class frmSample
                 Dim oledb As New DataTable
                 ' DataTable.Load reads the reader to its end, and the grid binds to the filled
                 ' table. On any error the message is shown and the grid keeps its previous source.
-                oledb.Load(rDr)
+                oledb.Load(Reader)
                 grdReport.DataSource = oledb
             End Using
         Catch ex As Exception

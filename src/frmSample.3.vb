@@ -159,10 +159,10 @@ Partial Public Class frmSample
     End Property
     Public Property GridFixBackColor() As Object
         Get
-            Return m_GridFixForeColor
+            Return m_GridFixBackColor
         End Get
         Set(ByVal value As Object)
-            m_GridFixForeColor = value
+            m_GridFixBackColor = value
         End Set
     End Property
     Public Property GridFixForeColor() As Object
@@ -516,8 +516,8 @@ Partial Public Class frmSample
 
             Using cn As New SqlConnection(ConStr)
                 cn.Open()
-                Cmd = New SqlClient.SqlCommand("Select case mrf_title_default when null then upper(mrf_title) " & _
-                                                "when '' then upper(mrf_title) else upper(mrf_title_default) end + " & _
+                Cmd = New SqlClient.SqlCommand("Select case when mrf_title_default is null then upper(mrf_title) " & _
+                                                "when mrf_title_default = '' then upper(mrf_title) else upper(mrf_title_default) end + " & _
                                                 "Case mrf_num_deno when 10 then ' in Ts' when 100 then ' in Hs' " & _
                                                 "when 1000 then ' in Ths' when 10000 then ' in TTs' " & _
                                                 "when 100000 then ' in Ls' when 10000000 then ' in Cr' else '' end Title," & _

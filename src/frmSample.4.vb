@@ -84,8 +84,8 @@ Partial Public Class frmSample
         rs.AbsolutePosition = m_myStartingIndex
         myVar = 1
         Application.DoEvents()
-        ' This reads every remaining row to EOF, not just one page.
-        Do Until rs.EOF
+        ' This reads one page of rows, or fewer when EOF comes first.
+        Do Until rs.EOF Or myVar > m_myPageSize
             NR = dtTable.Rows.Add()
             For iCount = 0 To rs.Fields.Count - 1
                 ' Values are copied by ordinal, so the recordset's field order must match
@@ -93,6 +93,7 @@ Partial Public Class frmSample
                 NR.Item(iCount) = rs.Fields.Item(iCount).Value
             Next
             rs.MoveNext()
+            myVar = myVar + 1
         Loop
 
         grdReport.DataBind()
@@ -236,7 +237,7 @@ Partial Public Class frmSample
                 ' denomination suffix, because each grid column is matched to its definition by
                 ' that text further down. For example, a title "Amount" with mrf_num_deno 100000
                 ' becomes "AMOUNT in Ls".
-                strFieldQry = strFieldQry & ",case mrf_title_default when null then upper(mrf_title) when '' then upper(mrf_title) else upper(mrf_title_default) end + Case mrf_num_deno when 10 then ' in Ts' when 100 then ' in Hs' when 1000 then ' in Ths' when 10000 then ' in TTs' when 100000 then ' in Ls' when 10000000 then ' in Cr' else '' end mrf_title"
+                strFieldQry = strFieldQry & ",case when mrf_title_default is null then upper(mrf_title) when mrf_title_default = '' then upper(mrf_title) else upper(mrf_title_default) end + Case mrf_num_deno when 10 then ' in Ts' when 100 then ' in Hs' when 1000 then ' in Ths' when 10000 then ' in TTs' when 100000 then ' in Ls' when 10000000 then ' in Cr' else '' end mrf_title"
                 strFieldQry = strFieldQry & ",isnull(mrf_Hide,0) mrf_Hide"
                 ' A denominator of 0 is returned as 1.
                 strFieldQry = strFieldQry & ",Case mrf_num_deno When  null then 1 when 0 then 1 else mrf_num_deno end mrf_num_deno"

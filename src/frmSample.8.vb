@@ -21,7 +21,7 @@ Partial Public Class frmSample
         If InStr(LCase(Con.ConnectionString), "sql") <> 0 Then
             SkipSql = "select ISNULL(mrb_Skip_space,0) from med_report_base where mrb_id = " & ReportID
         Else
-            SkipSql = "select iif(ISNULL(mrb_Skip_space)=0,0,mrb_Skip_space) from med_report_base where mrb_id = " & ReportID
+            SkipSql = "select iif(ISNULL(mrb_Skip_space)<>0,0,mrb_Skip_space) from med_report_base where mrb_id = " & ReportID
         End If
         Dim SkipCheck As Integer
         SkipCheck = GetValueFromTbl(SkipSql)
