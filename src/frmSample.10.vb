@@ -27,7 +27,7 @@ Partial Public Class frmSample
 
         rs = New ADODB.Recordset
         'delete duplicate values
-        Call ExecuteQry("delete from  Med_report_field_filter where mrff_custom = 1 or mrff_time = 1")
+        Call ExecuteQry("delete from  Med_report_field_filter where mrff_report_id = " & RptId & " and (mrff_custom = 1 or mrff_time = 1)")
 
         ' From here any error jumps to L0, so the filter is left partly written or unsaved and no
         ' message is shown.
@@ -58,16 +58,16 @@ Partial Public Class frmSample
                 ' If we are incorporating the time also then
                 If InStr(UCase(Con.ConnectionString), "SQL") = 0 Then
                     'If Oracle
-                    rs.Fields("mrff_value").Value = "'" & Format(CDate(FromDate), "dd/mm/yyyy H:mm:ss") & "' And '" & Format(CDate(ToDate), "dd/mm/yyyy H:mm:ss") & "'"
+                    rs.Fields("mrff_value").Value = "'" & Format(CDate(FromDate), "dd/MM/yyyy H:mm:ss") & "' And '" & Format(CDate(ToDate), "dd/MM/yyyy H:mm:ss") & "'"
                 Else
                     'If Sql/Access 
-                    rs.Fields("mrff_value").Value = "'" & Format(CDate(FromDate), "dd/mm/yyyy H:mm:ss") & "' And '" & Format(CDate(ToDate), "dd/mm/yyyy H:mm:ss") & "'"
+                    rs.Fields("mrff_value").Value = "'" & Format(CDate(FromDate), "dd/MM/yyyy H:mm:ss") & "' And '" & Format(CDate(ToDate), "dd/MM/yyyy H:mm:ss") & "'"
                 End If
                 rs.Fields("mrff_time").Value = 1
             Else
                 'if ordinary quesries then
                 If InStr(UCase(Con.ConnectionString), "SQL") = 0 Then
-                    rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "dd/mmm/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "dd/mmm/yyyy") & datequalifier
+                    rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "dd/MMM/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "dd/MMM/yyyy") & datequalifier
                 Else
                     'if user working with sql
                     rs.Fields("mrff_value").Value = datequalifier & Format(CDate(FromDate), "yyyy-MMM-dd") & datequalifier & " And " & datequalifier & Format(CDate(ToDate), "yyyy-MMM-dd") & datequalifier
@@ -110,17 +110,17 @@ Partial Public Class frmSample
                 ' If we are incorporating the time also then
                 If InStr(UCase(Con.ConnectionString), "SQL") = 0 Then
                     'If Oracle
-                    Str = "''" & Format(CDate(FromDate), "dd/mmm/yyyy H:mm:ss") & "''" & " And " & "''" & Format(CDate(ToDate), "dd/mmm/yyyy H:mm:ss") & "''"
+                    Str = "''" & Format(CDate(FromDate), "dd/MMM/yyyy H:mm:ss") & "''" & " And " & "''" & Format(CDate(ToDate), "dd/MMM/yyyy H:mm:ss") & "''"
                 Else
                     'If Sql/Access 
-                    Str = "''" & Format(CDate(FromDate), "dd/mmm/yyyy H:mm:ss") & "''" & " And " & "''" & Format(CDate(ToDate), "dd/mmm/yyyy H:mm:ss") & "''"
+                    Str = "''" & Format(CDate(FromDate), "dd/MMM/yyyy H:mm:ss") & "''" & " And " & "''" & Format(CDate(ToDate), "dd/MMM/yyyy H:mm:ss") & "''"
                 End If
 
             Else
                 'if ordinary quesries then
                 If InStr(UCase(Con.ConnectionString), "SQL") = 0 Then
                     'if Oracle
-                    Str = datequalifier & tempFrom & Format(CDate(FromDate), "dd/mmm/yyyy") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "dd/mmm/yyyy") & tempFrom & datequalifier
+                    Str = datequalifier & tempFrom & Format(CDate(FromDate), "dd/MMM/yyyy") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "dd/MMM/yyyy") & tempFrom & datequalifier
                 Else
                     'If Sql/Access 
                     Str = datequalifier & tempFrom & Format(CDate(FromDate), "yyyy-MMM-dd") & tempFrom & datequalifier & " And " & datequalifier & tempFrom & Format(CDate(ToDate), "yyyy-MMM-dd") & tempFrom & datequalifier
@@ -161,7 +161,7 @@ Err_Renamed:
         ' ReportViewRs as an unopened recordset.
         ReportViewRs = Nothing
         ReportViewRs = New ADODB.Recordset
-        Dim cMenuCursorLiboption, cMenuCursorType, cMenuCursorLib As Object
+        Dim cMenuCursorLiboption As Object = ADODB.CommandTypeEnum.adCmdText, cMenuCursorType As Object = ADODB.CursorTypeEnum.adOpenDynamic, cMenuCursorLib As Object = ADODB.CursorLocationEnum.adUseClient
         ReportViewRs.CursorLocation = cMenuCursorLib
         ReportViewRs.CursorLocation = cMenuCursorLib
         ' There is no local error handling, so an Open failure reaches the caller.

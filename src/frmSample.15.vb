@@ -54,8 +54,8 @@ Partial Public Class frmSample
                 ' mrff_value holds "from AND to"; once datequalifier is stripped, the text before
                 ' the first "AND" is trimmed to give the from date. If several rows match, the
                 ' last one wins.
-                FromDate = Trim(Microsoft.VisualBasic.Left(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), InStr(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), "AND") - 1))
-                ToDate = Trim(Microsoft.VisualBasic.Right(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), InStrRev(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), "AND") - 1))
+                FromDate = Trim(Microsoft.VisualBasic.Left(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), InStr(UCase(Replace(Rs.Fields("mrff_value").Value, datequalifier, "")), "AND") - 1))
+                ToDate = Trim(Mid(Replace(Rs.Fields("mrff_value").Value, datequalifier, ""), InStrRev(UCase(Replace(Rs.Fields("mrff_value").Value, datequalifier, "")), "AND") + 3))
                 Rs.MoveNext()
             Loop
             Rs.Close()
@@ -69,9 +69,9 @@ Partial Public Class frmSample
                     ToDate = Format(varFilterParamSub(5) & "", RtDtFormt)
                 End If
             Next i
-            ' Whenever this block runs, these lines set the range last, so the financial year
-            ' replaces any dates found above. Month 4 or later starts the year now; January to
-            ' March belong to the year that began the previous April.
+            ' When neither lookup found a range, the financial year is taken. Month 4 or later
+            ' starts the year now; January to March belong to the year that began the previous
+            ' April.
             If Month(Today()) > 3 Then
                 Yr = Year(Today())
             Else
@@ -79,8 +79,10 @@ Partial Public Class frmSample
             End If
             ' For example, in February Yr is last year, giving 1 April of last year to 31 March of
             ' this year, both formatted with RtDtFormt.
-            FromDate = CStr(Format(CDate("01/Apr/" & Yr), RtDtFormt))
-            ToDate = CStr(Format(CDate("31/Mar/" & Yr + 1), RtDtFormt))
+            If FromDate = "" And ToDate = "" Then
+                FromDate = CStr(Format(CDate("01/Apr/" & Yr), RtDtFormt))
+                ToDate = CStr(Format(CDate("31/Mar/" & Yr + 1), RtDtFormt))
+            End If
         End If
         Exit Sub
 Errorhandler:

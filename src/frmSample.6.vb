@@ -163,9 +163,9 @@ Partial Public Class frmSample
                     m_DateFilterStr = m_DateFilter & " Between " & datequalifier & FromDate & datequalifier & " and " & datequalifier & ToDate & datequalifier
                 Else
                     If m_TimeFilter <> 0 Then
-                        m_DateFilterStr = m_DateFilter & " Between " & datequalifier & Format(FromDate, "DD/MM/YYYY HH:MM:SS") & datequalifier & " and " & datequalifier & Format(ToDate, "DD/MM/YYYY HH:MM:SS") & datequalifier
+                        m_DateFilterStr = m_DateFilter & " Between " & datequalifier & Format(CDate(FromDate), "dd/MM/yyyy HH:mm:ss") & datequalifier & " and " & datequalifier & Format(CDate(ToDate), "dd/MM/yyyy HH:mm:ss") & datequalifier
                     Else
-                        m_DateFilterStr = m_DateFilter & " Between " & datequalifier & Format(FromDate, "MM/dd/yyyy") & datequalifier & " and " & datequalifier & Format(ToDate, "MM/dd/yyyy") & datequalifier
+                        m_DateFilterStr = m_DateFilter & " Between " & datequalifier & Format(CDate(FromDate), "MM/dd/yyyy") & datequalifier & " and " & datequalifier & Format(CDate(ToDate), "MM/dd/yyyy") & datequalifier
                     End If
                 End If
             End If
@@ -256,8 +256,8 @@ Partial Public Class frmSample
                                 strSql = strSql & "mrf_grptotal_allow,mrf_count_allow,mrf_formula,mrf_filter, "
                                 strSql = strSql & "mrf_fldnames,mrf_tabname,mrf_keyfield,mrf_groupby,mrf_wherekeyfield,Mrf_numeric_field,Mrf_Column_Removed,Mrf_edit_dt,Mrf_Grouptot_Disp,Mrf_cont_Perc,Mrf_Procedure_arg,mrf_print_hide,Mrf_Average,Mrf_Num_Deno,Mrf_Formula_Set,TS,Mrf_Title_Default) "
                                 strSql = strSql & "values (" & PassReportId & ",'" & rsfld.Fields("mch_cat_aname").Value & "', "
-                                strSql = strSql & "'" & rsfld.Fields("mch_cat_display_name").Value & " Code',0," & ReportposCntr.ToString & ",10,0,0,0,0,1,'N',"
-                                strSql = strSql & "1,0,0,0,0,0,0,0,'','',''," & IIf(Groupby <> 0, Groupby, 0) & ",'',2,0,getdate(),0,0,0,0,0,1,0,getdate(),'" & rsfld.Fields("mch_cat_display_name").Value & " Code')"
+                                strSql = strSql & "'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & " Code',0," & ReportposCntr.ToString & ",10,0,0,0,0,1,'N',"
+                                strSql = strSql & "1,0,0,0,0,0,0,0,'','',''," & IIf(Groupby <> 0, Groupby, 0) & ",'',2,0,getdate(),0,0,0,0,0,1,0,getdate(),'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & " Code')"
                                 modDB.ExecuteQry(strSql)
                                 If ItIsRpos7 Then
                                     mDefGroup = IIf(IsDBNull(rsfld.Fields("MCH_defgrouprpt").Value), 0, rsfld.Fields("MCH_defgrouprpt").Value)
@@ -268,8 +268,8 @@ Partial Public Class frmSample
                                 strSql = strSql & "mrf_grptotal_allow,mrf_count_allow,mrf_formula,mrf_filter, "
                                 strSql = strSql & "mrf_fldnames,mrf_tabname,mrf_keyfield,mrf_groupby,mrf_wherekeyfield,Mrf_numeric_field,Mrf_Column_Removed,Mrf_edit_dt,Mrf_Grouptot_Disp,Mrf_cont_Perc,Mrf_Procedure_arg,mrf_print_hide,Mrf_Average,Mrf_Num_Deno,Mrf_Formula_Set,TS,Mrf_Title_Default) "
                                 strSql = strSql & "values (" & PassReportId & ",'MCD" & LTrim(i.ToString) & ".MCD_CAT_NAME', "
-                                strSql = strSql & "'" & rsfld.Fields("mch_cat_display_name").Value & "'," & mDefGroup & "," & IIf(mDefGroup = 1, 1, ReportposCntr.ToString) & ",20," & mDefGroup & ",0,0,0,0,'T',"
-                                strSql = strSql & "1,0,0,0,0,0,0,0,'','',''," & IIf(Groupby <> 0, Groupby + 1, 0) & ",'',2,0,getdate(),0,0,0,0,0,0,0,getdate(),'" & rsfld.Fields("mch_cat_display_name").Value & "')"
+                                strSql = strSql & "'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & "'," & mDefGroup & "," & IIf(mDefGroup = 1, 1, ReportposCntr.ToString) & ",20," & mDefGroup & ",0,0,0,0,'T',"
+                                strSql = strSql & "1,0,0,0,0,0,0,0,'','',''," & IIf(Groupby <> 0, Groupby + 1, 0) & ",'',2,0,getdate(),0,0,0,0,0,0,0,getdate(),'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & "')"
                                 modDB.ExecuteQry(strSql)
                             End If
                             strSql = "insert into med_report_field (mrf_report_id,mrf_column,mrf_title,mrf_orderby,mrf_position,"
@@ -278,8 +278,8 @@ Partial Public Class frmSample
                             strSql = strSql & "mrf_grptotal_allow,mrf_count_allow,mrf_formula,mrf_filter, "
                             strSql = strSql & "mrf_fldnames,mrf_tabname,mrf_keyfield,mrf_groupby,mrf_wherekeyfield,Mrf_numeric_field,Mrf_Load_Currentlov,Mrf_Column_Removed,Mrf_TblName_desc,Mrf_Lov_FldName,Mrf_edit_dt,Mrf_Grouptot_Disp,Mrf_cont_Perc,Mrf_Procedure_arg,mrf_print_hide,Mrf_Average,Mrf_Num_Deno,Mrf_Formula_Set,TS,Mrf_Title_Default) "
                             strSql = strSql & "values (" & PassReportId & ",'" & rsfld.Fields("mch_cat_aname").Value & "', "
-                            strSql = strSql & "'" & rsfld.Fields("mch_cat_display_name").Value & " LOV',0," & ReportposCntr.ToString & ",10,0,0,0,0,1,'N',"
-                            strSql = strSql & "1,0,0,0,0,0,0,0,'Distinct MCD_CAT_NAME','MED_CATEGORY_DTL','MCD_CAT_CODE'," & IIf(Groupby <> 0, Groupby, 0) & ",'Where MCD_TYPE_CODE = " & mtypeid & " AND MCD_CAT_ANAME = ''" & rsfld.Fields("mch_cat_aname").Value & "''',2,1,0,'" & rsfld.Fields("mch_cat_display_name").Value & "','Category Name,Category Code',getdate(),0,0,0,0,0,0,0,getdate(),'" & rsfld.Fields("mch_cat_display_name").Value & " LOV') "
+                            strSql = strSql & "'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & " LOV',0," & ReportposCntr.ToString & ",10,0,0,0,0,1,'N',"
+                            strSql = strSql & "1,0,0,0,0,0,0,0,'Distinct MCD_CAT_NAME','MED_CATEGORY_DTL','MCD_CAT_CODE'," & IIf(Groupby <> 0, Groupby, 0) & ",'Where MCD_TYPE_CODE = " & mtypeid & " AND MCD_CAT_ANAME = ''" & rsfld.Fields("mch_cat_aname").Value & "''',2,1,0,'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & "','Category Name,Category Code',getdate(),0,0,0,0,0,0,0,getdate(),'" & Replace(rsfld.Fields("mch_cat_display_name").Value, "'", "''") & " LOV') "
                             modDB.ExecuteQry(strSql)
                             If Groupby <> 0 Then
                                 Groupby = Groupby + 2
@@ -304,7 +304,7 @@ Partial Public Class frmSample
                                             mCatGroup = arrtmp(3)
                                         End If
                                         modDB.ExecuteQry("Update Med_Report_Field Set mrf_width = " & arrtmp(1) & ",mrf_position =" & arrtmp(2) & " where mrf_report_id =" & ReportID & " and mrf_column = '" & rsfld.Fields("mch_cat_aname").Value & "'")
-                                        modDB.ExecuteQry("Update Med_Report_Field Set mrf_width = " & arrtmp(1) & ",mrf_position =" & arrtmp(2) & ",mrf_group =" & arrtmp(3) & " where mrf_report_id =" & ReportID & " and mrf_column = 'MCD" & LTrim(Microsoft.VisualBasic.Str(i)) & ".MCD_CAT_NAME'")
+                                        modDB.ExecuteQry("Update Med_Report_Field Set mrf_width = " & arrtmp(1) & ",mrf_position =" & arrtmp(2) & If(UBound(arrtmp) > 2, ",mrf_group =" & arrtmp(3), "") & " where mrf_report_id =" & ReportID & " and mrf_column = 'MCD" & LTrim(Microsoft.VisualBasic.Str(i)) & ".MCD_CAT_NAME'")
                                     End If
                                 Next
                                 rsctr = New ADODB.Recordset
@@ -351,7 +351,7 @@ Partial Public Class frmSample
                             If Not rssl.EOF Then
                                 strcode = strcode & "#mih_compid@" & rssl.Fields(0).Value
                                 rssl.MoveNext()
-                                strcode = strcode & "#mih_diviid@" & rssl.Fields(0).Value
+                                If Not rssl.EOF Then strcode = strcode & "#mih_diviid@" & rssl.Fields(0).Value
                             End If
                         Else
                             rssl = New ADODB.Recordset
@@ -359,7 +359,7 @@ Partial Public Class frmSample
                             If Not rssl.EOF Then
                                 strcode = strcode & "#mih_compid@" & rssl.Fields(0).Value
                                 rssl.MoveNext()
-                                strcode = strcode & "#mih_diviid@" & rssl.Fields(0).Value
+                                If Not rssl.EOF Then strcode = strcode & "#mih_diviid@" & rssl.Fields(0).Value
                             End If
                         End If
                         modDB.ExecuteQry("Update Med_Report_Field Set Mrf_LovRel_KeyField ='" & strcode & "' where mrf_Load_currentlov <> 0 and (mrf_Fldnames <> '' And mrf_Fldnames <> '0') and mrf_keyfield = 'mih_item_code' and Mrf_Report_Id =" & PassReportId)

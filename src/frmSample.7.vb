@@ -47,14 +47,14 @@ Partial Class frmSample
                     ElseIf rsFld.Fields("mrff_Yesterday").Value <> 0 Then
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(DateAdd("D", -1, Date.Today), "yyyy-MM-dd") & datequalifier & " And " & datequalifier & Format(DateAdd("D", -1, Date.Today), "yyyy-MM-dd") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_ThisWeek").Value <> 0 Then
-                        x = Date.Today.DayOfWeek
-                        StartDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd(DateInterval.Day, -(x - 1), Date.Today).Day)
-                        StopDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", (7 - x), Date.Today).Day)
+                        x = Weekday(Date.Today, FirstDayOfWeek.Sunday)
+                        StartDate = DateAdd(DateInterval.Day, -(x - 1), Date.Today)
+                        StopDate = DateAdd("d", (7 - x), Date.Today)
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "yyyy-MM-dd") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_LastWeek").Value <> 0 Then
                         x = Weekday(Date.Today, FirstDayOfWeek.Sunday)
-                        StartDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", -(x + 6), Date.Today).Day)
-                        StopDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", -(x), Date.Today).Day)
+                        StartDate = DateAdd("d", -(x + 6), Date.Today)
+                        StopDate = DateAdd("d", -(x), Date.Today)
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_ThisMonth").Value <> 0 Then
                         StartDate = DateSerial(Date.Today.Year, Date.Today.Month, 1)
@@ -134,13 +134,13 @@ Partial Class frmSample
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(DateAdd("D", -1, Date.Today), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(DateAdd("D", -1, Date.Today), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_ThisWeek").Value <> 0 Then
                         x = Weekday(Date.Today, FirstDayOfWeek.Sunday)
-                        StartDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", -(x - 1), Date.Today).Day)
-                        StopDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", 7 - x, Date.Today).Day)
+                        StartDate = DateAdd("d", -(x - 1), Date.Today)
+                        StopDate = DateAdd("d", 7 - x, Date.Today)
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_LastWeek").Value <> 0 Then
                         x = Weekday(Date.Today, FirstDayOfWeek.Sunday)
-                        StartDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", -(x + 6), Date.Today).Day)
-                        StopDate = DateSerial(Date.Today.Year, Date.Today.Month, DateAdd("d", -(x), Date.Today).Day)
+                        StartDate = DateAdd("d", -(x + 6), Date.Today)
+                        StopDate = DateAdd("d", -(x), Date.Today)
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_ThisMonth").Value <> 0 Then
                         StartDate = DateSerial(Date.Today.Year, Date.Today.Month, 1)
@@ -161,7 +161,7 @@ Partial Class frmSample
                         ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And
                     ElseIf rsFld.Fields("mrff_operator").Value = "Between" Then
                         StartDate = Replace(Strings.Left(rsFld.Fields("mrff_value").Value, InStr(UCase(rsFld.Fields("mrff_value").Value), "AND") - 1), "'", "")
-                        StopDate = Replace(Strings.Right(rsFld.Fields("mrff_value").Value, InStr(UCase(rsFld.Fields("mrff_value").Value), "AND") - 1), "'", "")
+                        StopDate = Replace(Mid(rsFld.Fields("mrff_value").Value, InStr(UCase(rsFld.Fields("mrff_value").Value), "AND") + 3), "'", "")
 
                         If InStr(StartDate, "/") Then
                             ReportFilter = ReportFilter & Trim(rsFld.Fields("mrff_column").Value) & " " & Trim(rsFld.Fields("mrff_operator").Value) & " " & datequalifier & Format(CDate(StartDate), "MM/dd/yyyy") & datequalifier & " And " & datequalifier & Format(CDate(StopDate), "MM/dd/yyyy") & datequalifier & Str_And

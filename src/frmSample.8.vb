@@ -71,9 +71,8 @@ ErrHand:
     Public Function ChkMrffCustom()
         On Error Resume Next
 
-        ' This clears every custom or time filter row for all reports, not just ReportID, and any
-        ' error is ignored.
-        ExecuteQry("delete from  Med_report_field_filter where mrff_custom = 1 or mrff_time = 1")
+        ' This clears the custom or time filter rows of ReportID, and any error is ignored.
+        ExecuteQry("delete from  Med_report_field_filter where mrff_report_id = " & ReportID & " and (mrff_custom = 1 or mrff_time = 1)")
 
     End Function
 

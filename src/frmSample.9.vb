@@ -44,15 +44,15 @@ Partial Public Class frmSample
                         'condition when start and end dates are present
                         ReportDateFltr = ""
                         Para1 = Trim(Strings.Left(Replace(rDr("mrff_value").ToString, datequalifier, ""), InStr(Replace(UCase(rDr("mrff_value").ToString), datequalifier, ""), "AND") - 1))
-                        Para2 = Trim(Strings.Right(Replace(rDr("mrff_value").ToString, datequalifier, ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), datequalifier, ""), "AND") - 1))
+                        Para2 = Trim(Mid(Replace(rDr("mrff_value").ToString, datequalifier, ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), datequalifier, ""), "AND") + 3))
                     ElseIf rDr("mrf_type").ToString = "M" Then
                         'condition when start and end dates are present
                         ReportDateFltr = ""
                         Para1 = Trim(Strings.Left(Replace(rDr("mrff_value").ToString, "'", ""), InStr(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1) & " " & TimeValue(Strings.Left(Replace(rDr("mrff_value").ToString, "'", ""), InStr(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1)))
-                        Para2 = Trim(Strings.Right(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1) & " " & TimeValue(Strings.Right(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1)))
+                        Para2 = Trim(Mid(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") + 3) & " " & TimeValue(Mid(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") + 3)))
                     ElseIf rDr("mrf_type").ToString = "N" And UCase(Trim(rDr("mrff_operator").ToString)) = "BETWEEN" Then
                         Para1 = Trim(Strings.Left(Replace(rDr("mrff_value").ToString, "'", ""), InStr(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1))
-                        Para2 = Trim(Strings.Right(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") - 1))
+                        Para2 = Trim(Mid(Replace(rDr("mrff_value").ToString, "'", ""), InStrRev(Replace(UCase(rDr("mrff_value").ToString), "'", ""), "AND") + 3))
                     Else
                         Para1 = Trim(Replace(rDr("mrff_value").ToString, "'", ""))
                     End If

@@ -140,4 +140,43 @@ Public Class DateRangeTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AppliedRange_StaysWhenAnotherReportStoresItsRange()
+        Using oModals As New Modals
+            Dim frm As frmSample = OpenReport(501)
+            frm.FromDTPicker.Value = #12/25/2025#
+            frm.ToDTPicker.Value = #1/31/2026#
+            frm.btnApply.PerformClick()
+            OpenReport(502)
+            Assert.Equal("'2025-Dec-25' And '2026-Jan-31'", Scalar("select mrff_value from med_report_field_filter where mrff_report_id = 501"))
+            Assert.Empty(oModals.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TimeRange_IsStoredDayMonthYear()
+        Using oModals As New Modals
+            Dim frm As frmSample = OpenReport(502)
+            frm.FunDtinsFltr(CStr(#12/25/2025 9:30:00 AM#), CStr(#1/31/2026 6:00:00 PM#), 502, True)
+            Assert.Equal("'25/12/2025 9:30:00' And '31/01/2026 18:00:00'", Scalar("select mrff_value from med_report_field_filter where mrff_report_id = 502"))
+            Assert.Empty(oModals.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>Stored "this week" and "last week" filters of report 601 (its sale date is shown) run Sunday to Saturday.</summary>
+    <Fact>
+    Public Sub StoredWeekFilters_RunFromSundayToSaturday()
+        Dim dSunday As Date = Date.Today.AddDays(-Date.Today.DayOfWeek)
+        For Each sWeek As String In {"1, 0", "0, 1"}
+            Scalar("INSERT INTO med_report_field_filter (mrff_report_id, mrff_column, mrff_operator, mrff_and, mrff_or, mrff_not, mrff_today, mrff_yesterday, " &
+                   "mrff_thisweek, mrff_lastweek, mrff_thismonth, mrff_lastmonth, mrff_thisyear, mrff_custom, mrff_time) VALUES (601, 'S.SALE_DATE', 'Between', 1, 0, 0, 0, 0, " & sWeek & ", 0, 0, 0, 0, 0)")
+        Next
+        Using oModals As New Modals
+            Dim frm As frmSample = OpenReport(601)
+            Assert.Contains("S.SALE_DATE Between '" & dSunday.ToString("yyyy-MM-dd") & "' And '" & dSunday.AddDays(6).ToString("MM/dd/yyyy") & "'", frm.ReportFilter)
+            Assert.Contains("S.SALE_DATE Between '" & dSunday.AddDays(-7).ToString("MM/dd/yyyy") & "' And '" & dSunday.AddDays(-1).ToString("MM/dd/yyyy") & "'", frm.ReportFilter)
+            Assert.Empty(oModals.Messages)
+        End Using
+    End Sub
+
 End Class

@@ -57,6 +57,18 @@ Public Class DrillDownTests
     End Sub
 
     <Fact>
+    Public Sub DateRangeLink_WithoutDates_TakesTheStoredRangeOfTheDateColumn()
+        Using oModals As New Modals
+            Dim frm As frmSample = ItemTotals(True)
+            frm.rbtnDontApply.Checked = True
+            frm.btnApply.PerformClick()
+            frm.ReportDate = "S.SALE_DATE"
+            Assert.Equal({"1"}, Sales(ClickCell(frm, "Apple", "AMOUNT")))
+            Assert.Empty(oModals.Messages)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LinkWithSections_OpensTheSectionOfTheRowsValue()
         Scalar("UPDATE med_report_field SET mrf_link = '$(S.ITEM_NAME)==""Cherry""=902&Sales Lines&ITEM=$(S.ITEM_NAME)#$(S.ITEM_NAME)==""Apple""=902&Sales Lines&ITEM=$(S.ITEM_NAME)' WHERE mrf_report_id = 901 AND mrf_title = 'Item'")
         Dim frm As frmSample = ItemTotals(False)

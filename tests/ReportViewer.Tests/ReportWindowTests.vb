@@ -188,4 +188,61 @@ Public Class ReportWindowTests
         Assert.EndsWith(" ORDER BY O.ORDER_DATE, O.PARTY_NAME DESC", OpenReport(201).txtQuery.Text)
     End Sub
 
+    <Fact>
+    Public Sub ProcedureArguments_TakeBothBoundsOfABetweenFilter_OtherReportsKeepTheirRanges()
+        OpenReport(501)
+        Dim frm As frmSample = OpenReport(201)
+        Scalar("UPDATE med_report_field SET mrf_procedure_arg = 1 WHERE mrf_report_id = 201 AND mrf_column = 'O.QTY' " &
+               "INSERT INTO med_report_field_filter (mrff_report_id, mrff_column, mrff_operator, mrff_value) VALUES (201, 'O.QTY', 'Between', '5 And 100')")
+        Assert.Equal("EXEC ORDER_SUMMARY 5, 100", frm.PassArgument("Exec Order_Summary Para1, Para1A"))
+        Assert.Equal(1, Scalar("SELECT count(*) FROM med_report_field_filter WHERE mrff_report_id = 501"))
+    End Sub
+
+    ''' <summary>Report 301's fields after it is opened, as "title width position".</summary>
+    Private Shared Function CategoryFields() As String
+        Using oCon As New SqlClient.SqlConnection(ConStr)
+            oCon.Open()
+            Using oCmd As New SqlClient.SqlCommand("SELECT mrf_title + ' ' + ltrim(str(mrf_width)) + ' ' + ltrim(str(mrf_position)) FROM med_report_field WHERE mrf_report_id = 301 ORDER BY mrf_position, mrf_title", oCon)
+                Using oRdr As SqlClient.SqlDataReader = oCmd.ExecuteReader()
+                    Dim sFields As New List(Of String)
+                    While oRdr.Read()
+                        sFields.Add(oRdr.GetString(0))
+                    End While
+                    Return String.Join(",", sFields)
+                End Using
+            End Using
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub CategoryReport_NameWithAQuote_AddsItsFields()
+        Scalar("UPDATE med_category_hdr SET mch_cat_display_name = 'Maker''s Brand'")
+        Using New Modals
+            OpenReport(301)
+        End Using
+        Assert.Equal("Maker's Brand 20 1,Maker's Brand Code 10 1,Maker's Brand LOV 10 1,Item 20 2", CategoryFields())
+    End Sub
+
+    <Fact>
+    Public Sub CategoryReport_StoredWidthAndPositionWithoutGroup_AreTaken()
+        Scalar("UPDATE med_report_base SET mrb_category_code = '1#25#3' WHERE mrb_id = 301")
+        Using oModals As New Modals
+            Dim frm As frmSample = OpenReport(301)
+            Assert.Empty(oModals.Messages)
+            Assert.Equal("Item 20 2,Brand 25 3,Brand Code 25 3,Brand LOV 25 3", CategoryFields())
+            Assert.Equal("Total Records : 3", frm.stsbarRecords.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CategoryReport_CompanyFieldWithoutDivision_RunsTheReport()
+        Scalar("INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field, mrf_tabname, mrf_fldnames) " &
+               "VALUES (301, 'MIH_ITEM_CODE', 'Company', 'Company', 'T', 2, 10, 1, 'med_company', 'mc_name')")
+        Using oModals As New Modals
+            Dim frm As frmSample = OpenReport(301)
+            Assert.Empty(oModals.Messages)
+            Assert.Equal("Total Records : 3", frm.stsbarRecords.Text)
+        End Using
+    End Sub
+
 End Class

@@ -171,3 +171,35 @@ INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_de
 INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_filter, mrf_fldNames, mrf_KeyField, mrf_tabName, mrf_wherekeyfield, mrf_lov_fldName)
     VALUES (601, 'S.ITEM_CODE', 'Item Code', 'Item Code', 'T', 7, 1, 'ITEM_NAME', 'ITEM_CODE', 'SALES', '', 'Item,Code,')
 GO
+-- Report 301 (report window tests): items of a type whose one category (Brand) the report build
+-- adds as fields: a hidden code, the name (joined from med_category_dtl) and a lookup.
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'ITEM_MASTER') DROP TABLE ITEM_MASTER
+GO
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'med_type_master') DROP TABLE med_type_master
+GO
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'med_category_hdr') DROP TABLE med_category_hdr
+GO
+IF EXISTS (SELECT name FROM sysobjects WHERE name = 'med_category_dtl') DROP TABLE med_category_dtl
+GO
+CREATE TABLE med_type_master (mtm_type_code int NOT NULL, mtm_type_name varchar(50) NOT NULL, mtm_type_active varchar(1) NOT NULL)
+GO
+CREATE TABLE med_category_hdr (mch_type_code int NOT NULL, mch_cat_sequence int NOT NULL, mch_cat_aname varchar(50) NOT NULL,
+    mch_cat_display_name varchar(50) NOT NULL, mch_cat_enabled varchar(1) NOT NULL)
+GO
+CREATE TABLE med_category_dtl (mcd_type_code int NOT NULL, mcd_cat_aname varchar(50) NOT NULL, mcd_cat_code varchar(10) NOT NULL, mcd_cat_name varchar(50) NOT NULL)
+GO
+CREATE TABLE ITEM_MASTER (MIH_ITEM_CODE varchar(10) NOT NULL, MIH_NAME varchar(50) NOT NULL, MIH_MITEM_TYPE int NOT NULL, MIH_CATEGORY_1 varchar(10) NULL)
+GO
+INSERT INTO med_type_master VALUES (1, 'Grocery', 'Y')
+INSERT INTO med_category_hdr VALUES (1, 1, 'MIH_CATEGORY_1', 'Brand', 'Y')
+INSERT INTO med_category_dtl VALUES (1, 'MIH_CATEGORY_1', 'B1', 'Sunrise')
+INSERT INTO med_category_dtl VALUES (1, 'MIH_CATEGORY_1', 'B2', 'Golden Farm')
+INSERT INTO ITEM_MASTER VALUES ('I1', 'Rice', 1, 'B1')
+INSERT INTO ITEM_MASTER VALUES ('I2', 'Flour', 1, 'B2')
+INSERT INTO ITEM_MASTER VALUES ('I3', 'Sugar', 1, 'B1')
+GO
+INSERT INTO med_report_base (mrb_id, mrb_name, mrb_lookin, mrb_sql, mrb_where, mrf_category_id, mrb_date_Replace, mrb_Asc_desc)
+    VALUES (301, 'Items by Brand', 1, 'FROM ITEM_MASTER', '', 1, 0, 0)
+INSERT INTO med_report_field (mrf_report_id, mrf_column, mrf_title, mrf_title_default, mrf_type, mrf_position, mrf_width, mrf_selected_field)
+    VALUES (301, 'MIH_NAME', 'Item', 'Item', 'T', 1, 20, 1)
+GO
