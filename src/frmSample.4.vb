@@ -282,7 +282,7 @@ Partial Public Class frmSample
                         dv.RowStateFilter = DataViewRowState.OriginalRows
                         ' The match uses the grid column key, which is the report query's column
                         ' name.
-                        dv.RowFilter = "mrf_title = '" & .Key & "'"
+                        dv.RowFilter = "mrf_title = '" & Replace(.Key, "'", "''") & "'"
                         If dv.Count > 0 Then
                             dv.Sort = "mrf_column"
                             strFilterCriteria = ""

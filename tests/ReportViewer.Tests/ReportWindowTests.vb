@@ -237,8 +237,9 @@ Public Class ReportWindowTests
     <Fact>
     Public Sub CategoryReport_NameWithAQuote_AddsItsFields()
         Scalar("UPDATE med_category_hdr SET mch_cat_display_name = 'Maker''s Brand'")
-        Using New Modals
+        Using oModals As New Modals
             OpenReport(301)
+            Assert.Empty(oModals.Messages)
         End Using
         Assert.Equal("Maker's Brand 20 1,Maker's Brand Code 10 1,Maker's Brand LOV 10 1,Item 20 2", CategoryFields())
     End Sub
