@@ -10,7 +10,7 @@ Public Class frmDBConnections
     ''' its old entries.
     ''' </summary>
     Private Sub LoadDatabases()
-        ConStr = "data source=" & txtServer.Text & ";Initial Catalog=master;User Id=sa;Password=YOUR_PASSWORD"
+        ConStr = "data source=" & txtServer.Text & ";Initial Catalog=master;User Id=" & ConfigurationManager.AppSettings("DatabaseUser") & ";Password=" & ConfigurationManager.AppSettings("DatabasePassword")
         Try
             Using Cn As New SqlClient.SqlConnection(ConStr)
                 Using rCmd
@@ -40,7 +40,7 @@ Public Class frmDBConnections
     End Sub
     Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
         ConStr = ""
-        ConStr = "data source=" & txtServer.Text & ";Initial Catalog=" & cmbDatabase.Text & ";User Id=sa;Password=YOUR_PASSWORD;MultipleActiveResultSets=True"
+        ConStr = "data source=" & txtServer.Text & ";Initial Catalog=" & cmbDatabase.Text & ";User Id=" & ConfigurationManager.AppSettings("DatabaseUser") & ";Password=" & ConfigurationManager.AppSettings("DatabasePassword") & ";MultipleActiveResultSets=True"
         If ConnectDB() = False Then
             MsgBox("Database connection problem", MsgBoxStyle.Critical)
             Exit Sub
