@@ -498,8 +498,8 @@ Public Class frmCommon
         End Try
     End Sub
     ''' <summary>
-    ''' Every row overwrites the same layout-wide setting, so the last row in the grid decides the
-    ''' outcome.
+    ''' The setting is layout-wide: the first grouped field with Hide checked keeps totals out of
+    ''' the group footers, and the rows after it are not looked at.
     ''' </summary>
     Public Sub HideGroupTotal()
         Try
@@ -508,6 +508,7 @@ Public Class frmCommon
                 ' columns and its Hide box is checked.
                 If my_Parent.grdReport.DisplayLayout.Bands(0).SortedColumns.Exists(UCase(iRow.Cells("Fields").Text)) And CBool(iRow.Cells("Hide").Text) = True Then
                     my_Parent.grdReport.DisplayLayout.Override.SummaryDisplayArea = Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.Bottom
+                    Exit For
                 Else
                     my_Parent.grdReport.DisplayLayout.Override.SummaryDisplayArea = Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.Bottom Or Infragistics.Win.UltraWinGrid.SummaryDisplayAreas.GroupByRowsFooter
                 End If
@@ -624,8 +625,9 @@ Public Class frmCommon
     Private Sub grdRemove_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdRemove.KeyDown
         Select Case e.KeyValue
             Case Keys.Enter
-                ' Enter on the last row moves focus to Ok instead of wrapping to the top.
-                If grdRemove.ActiveRow.Index = grdRemove.Rows.Count - 1 Then
+                ' Enter on the last row, or with no active row, moves focus to Ok instead of wrapping
+                ' to the top.
+                If grdRemove.ActiveRow Is Nothing OrElse grdRemove.ActiveRow.Index = grdRemove.Rows.Count - 1 Then
                     cmdRemoveApply.Focus()
                 Else
                     ' Entering and then leaving edit mode around the move commits the cell. That

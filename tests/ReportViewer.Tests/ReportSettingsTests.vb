@@ -230,6 +230,30 @@ Public Class ReportSettingsTests
     End Sub
 
     <Fact>
+    Public Sub HideGroupTotal_TickedForAGroupBeforeAnother_KeepsTotalsOutOfGroupFooters()
+        Scalar("update med_report_field set mrf_group = 1 where mrf_report_id = 601 and mrf_title = 'Sale Date'")
+        Dim frm As frmSample = OpenReport(601)
+        ' The editor lists the two groups in the database's order; the first one listed is ticked.
+        Dim sFirst As String
+        Using oEditor As frmCommon = Opened(Of frmCommon)(frm.HideGroupTotalToolStripMenuItem)
+            sFirst = oEditor.grdRemove.Rows(0).Cells("Fields").Text
+        End Using
+        Edit(frm.HideGroupTotalToolStripMenuItem, "Hide", sFirst, True)
+        Assert.Equal(SummaryDisplayAreas.Bottom, frm.grdReport.DisplayLayout.Override.SummaryDisplayArea)
+    End Sub
+
+    <Fact>
+    Public Sub Editor_WithNoFieldsToList_SaysSo_AndEnterGoesToOk()
+        Dim frm As frmCommon
+        Using oModals As New Modals
+            frm = Opened(Of frmCommon)(OpenReport(1101).HideGroupTotalToolStripMenuItem)
+            Assert.Equal({"No fields to Hide Group Total"}, oModals.Messages)
+        End Using
+        Press(frm.grdRemove, Keys.Enter)
+        Assert.True(frm.cmdRemoveApply.Focused)
+    End Sub
+
+    <Fact>
     Public Sub LovCustomizer_ReloadsTheFilterGrid()
         Dim frm As frmSample = OpenReport(601)
         Assert.Equal(1, frm.grdFilter.Rows.Count)
