@@ -102,7 +102,7 @@ Public Class frmLOV
     Private Sub grdLOV_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdLOV.KeyDown
         If e.KeyCode = Keys.Space Then
             ' Space flips the tick on the active row.
-            grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value = Not CBool(grdLOV.DisplayLayout.ActiveRow.Cells("Select").Text)
+            grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value = Not True.Equals(grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value)
         ElseIf e.KeyCode = Keys.Return Then
             ' The ticks are gathered before the data source is cleared, because clearing it
             ' removes the rows being read.
@@ -112,7 +112,8 @@ Public Class frmLOV
         End If
     End Sub
     Private Sub grdLOV_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles grdLOV.MouseDoubleClick
-        grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value = Not CBool(grdLOV.DisplayLayout.ActiveRow.Cells("Select").Text)
+        If grdLOV.DisplayLayout.ActiveRow Is Nothing Then Exit Sub
+        grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value = Not True.Equals(grdLOV.DisplayLayout.ActiveRow.Cells("Select").Value)
     End Sub
     ''' <summary>
     ''' Keys come from the last query column and names from the first column, each joined with

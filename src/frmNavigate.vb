@@ -27,7 +27,7 @@ Public Class FrmNavigate
         lth = FindWindow(vbNullString, "Report Navigation")
         ' The text goes to this first child control rather than to the top-level window itself.
         myTarget = FindWindowEx(lth, 0, vbNullString, vbNullString)
-        If myTarget = 0 Then
+        If lth = 0 Or myTarget = 0 Then
             Exit Sub
         Else
             SendMessage(myTarget, 12, CInt(Me.Handle), strParam)
