@@ -1,6 +1,3 @@
-Imports Infragams = Infragistics.Win.UltraWinGrid
-Imports inf9 = Infragistics.Win.UltraWinGrid
-
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmSample
     Inherits System.Windows.Forms.Form
@@ -454,12 +451,8 @@ Partial Public Class frmSample
 
     Private StrQry As String
     Private Str As String
-    ''' <summary>
-    ''' Infragams and inf9 are both Imports aliases for Infragistics.Win.UltraWinGrid, so either
-    ''' prefix names the same types.
-    ''' </summary>
-    Private iRow As Infragams.UltraGridRow
-    Private iCol As Infragams.UltraGridColumn
+    Private iRow As Infragistics.Win.UltraWinGrid.UltraGridRow
+    Private iCol As Infragistics.Win.UltraWinGrid.UltraGridColumn
 
     ''' <summary>
     ''' Nothing until assigned, so check it before indexing.
