@@ -366,10 +366,8 @@ Public Class SetPrinter
         Dim pcbNeeded As Long
         Dim pDefault As PRINTER_DEFAULTS
         Dim pPrinterInfo() As IntPtr
-        Dim _strDefaultPrinter As String
-        _strDefaultPrinter = m_sCurrPrinterDevName
         pDefault.DesiredAccess = PRINTER_ALL_ACCESS
-        Res = OpenPrinter(_strDefaultPrinter, hPrn, pDefault)
+        Res = OpenPrinter(m_sCurrPrinterDevName, hPrn, pDefault)
         '(uses PRINTER_INFO_2 structure)
 
         If Res = 0 Then
