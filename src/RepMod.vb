@@ -1623,7 +1623,6 @@ Public Class RepMod
     ''' </summary>
     Public Function FormatDate(ByVal InputDate As Date) As String
         Dim myDatesep As String
-        Dim finaldate As String
         Dim Tempstr1 As String
         If Not IsDBNull(InputDate) Then
             Tempstr1 = Format(InputDate, "dd/MM/yyyy")
@@ -1636,8 +1635,7 @@ Public Class RepMod
             End If
             Tempstr1 = Replace(Tempstr1, myDatesep, "/")
             Tempstr1 = Replace(Tempstr1, myDatesep, "/")
-            finaldate = Tempstr1
-            FormatDate = finaldate
+            FormatDate = Tempstr1
         End If
     End Function
     ''' <summary>
@@ -1890,7 +1888,6 @@ Public Class RepMod
                         ByVal DeciDigit As Integer) As String
         Dim myFormat As String
         Dim decisep As String
-        Dim finaltext As String
         Dim Tempstr1 As String
         ' A local i, so calls from inside loops over the class-level i leave that counter alone.
         Dim i As Integer
@@ -1915,8 +1912,7 @@ Public Class RepMod
             ' character.
             decisep = Mid(Tempstr1, Len(Tempstr1) - DeciDigit, 1)
             Tempstr1 = Replace(Tempstr1, decisep, ".")
-            finaltext = Tempstr1
-            FormatText = finaltext
+            FormatText = Tempstr1
         End If
 
     End Function
