@@ -87,7 +87,6 @@ Public Class RepMod
     ''' ";" ends the loop cleanly.
     ''' </summary>
     Public Function Heading(ByVal ColHeadings As String)
-        Dim tempcol As Integer = 0
         ' Ncols and ColumnWidth are rebuilt from scratch on every call. When ColHeadings1 or
         ' ColHeadings2 is printed after ColHeadings, the widths used for the detail rows come from
         ' the last heading string parsed.
@@ -112,10 +111,6 @@ Public Class RepMod
             ColumnWidth(Ncols - 1) = CWidth
 
             colhead(Ncols - 1) = Left(colhead(Ncols - 1), InStr(colhead(Ncols - 1), "_") - 1)
-            If Ncols = 1 Then
-                tempcol = 5
-            Else : tempcol = tempcol + CWidth + 2
-            End If
         Loop
         PrintHeadingContent(colhead)
     End Function
@@ -364,7 +359,7 @@ Public Class RepMod
     End Sub
 
     Public Sub PrintDetailSupp132Col(ByVal temp_rs As ADODB.Recordset)
-        Dim prevVal, appendingVal As String
+        Dim prevVal As String
         Dim Tempstr2, Tempstr3 As String
         Dim tabcnt, tabcnt1, i As Integer
         Dim Compval As Boolean
@@ -412,12 +407,10 @@ Public Class RepMod
             ' the last serial given out, because SNo is blanked on repeats. Example: field 0
             ' values A, A, B give serials 1, blank, 2.
             If i = 1 Then
-                appendingVal = temp_rs(0).Value
                 prevVal = temp_rs(0).Value
                 SNo = 1
                 tempstr4 = 1
             ElseIf prevVal = temp_rs(0).Value Then
-                appendingVal = ""
                 If Len(SNo) > 0 Then
                     tempstr4 = SNo
                 End If
@@ -428,7 +421,6 @@ Public Class RepMod
                 SNo = Val(tempstr4) + 1
                 tempstr4 = SNo
                 prevVal = temp_rs(0).Value
-                appendingVal = temp_rs(0).Value
             End If
             For type = 0 To Ncols - 1
                 ' These types are formatted as numbers with FormatText(…, 11, 2), and a null
@@ -1145,7 +1137,6 @@ Public Class RepMod
     ''' columns. Run this before the detail writers, which index these arrays.
     ''' </summary>
     Public Sub TotalAnalysis()
-        Dim tempcol As Integer = 0
         Totpgcols = 0
         While Len(TotPagewise) > 0
             Totpgcols = Totpgcols + 1
@@ -1158,7 +1149,6 @@ Public Class RepMod
             TotPagewise = Mid(TotPagewise, Len(PagetotCol(Totpgcols - 1)) + 2)
         End While
 
-        tempcol = 0
         TotGrncols = 0
         While Len(TotGrand) > 0
             TotGrncols = TotGrncols + 1
@@ -1207,7 +1197,6 @@ Public Class RepMod
 
     Public Sub PageTotPrint132col()
         Dim value As String
-        Dim Tempstr1 As String = ""
         If Totpgcols > 0 Then
             Line132Col()
             Print(1, Tab(5), "Page Total :")
@@ -1226,7 +1215,6 @@ Public Class RepMod
 
     Public Sub PageTotPrint80col()
         Dim value As String
-        Dim Tempstr1 As String = ""
         If Totpgcols > 0 Then
             Line80Col()
             Print(1, Tab(5), "Page Total :")
@@ -1248,7 +1236,6 @@ Public Class RepMod
     End Sub
     Public Sub GrandTotPrint132col()
         Dim value As String
-        Dim Tempstr1 As String = ""
 
         Line132Col()
         If TotGrncols > 0 Then
@@ -1264,7 +1251,6 @@ Public Class RepMod
     End Sub
     Public Sub GrandTotPrint80col()
         Dim value As String
-        Dim Tempstr1 As String = ""
         Line80Col()
         If TotGrncols > 0 Then
             Print(1, Tab(5), "Grand Total :")
@@ -1371,7 +1357,7 @@ Public Class RepMod
 
     End Sub
     Public Sub PrintGroupContent80Col(ByVal ColArray() As String, ByVal RepTitle As String, ByVal RepHeading As String)
-        Dim TempStr, TempContents, Tempstr1, Tempstr2 As String
+        Dim TempStr, TempContents, Tempstr2 As String
         Dim index As Object
 
         If HasMoreContent = False Then
@@ -1437,12 +1423,10 @@ Public Class RepMod
         If HasMoreContent = True Then
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
-            Tempstr1 = SNo
             PrintdetailContent80Col(ColArray, RepTitle, RepHeading)
         Else
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
-            Tempstr1 = SNo
             Exit Sub
         End If
 
@@ -1535,7 +1519,7 @@ Public Class RepMod
 
     End Sub
     Public Sub PrintGroupContent132Col(ByVal ColArray() As String, ByVal RepTitle As String, ByVal RepHeading As String)
-        Dim TempStr, TempContents, Tempstr1, Tempstr3 As String
+        Dim TempStr, TempContents, Tempstr3 As String
         Dim index As Object
 
         If SNoSuppFlag = False Then
@@ -1605,12 +1589,10 @@ Public Class RepMod
         If HasMoreContent = True Then
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
-            Tempstr1 = SNo
             PrintdetailContent132Col(ColArray, RepTitle, RepHeading)
         Else
             PrintLine(1, cpi_15 & tempstr)
             lineNo = lineNo + 1
-            Tempstr1 = SNo
             Exit Sub
         End If
 
@@ -1642,7 +1624,6 @@ Public Class RepMod
     ''' Same parsing as Heading; it sets Ncols and ColumnWidth but prints nothing.
     ''' </summary>
     Public Function MultiHeadingColWidth(ByVal ColHeadings As String)
-        Dim tempcol As Integer = 0
         Ncols = 0
         Dim CWidth As Integer
         Dim tempcolhead = ColHeadings
@@ -1664,11 +1645,6 @@ Public Class RepMod
             ColumnWidth(Ncols - 1) = CWidth
 
             colhead(Ncols - 1) = Left(colhead(Ncols - 1), InStr(colhead(Ncols - 1), "_") - 1)
-
-            If Ncols = 1 Then
-                tempcol = 5
-            Else : tempcol = tempcol + CWidth + 2
-            End If
         Loop
 
     End Function
