@@ -621,10 +621,10 @@ Public Class RepMod
         Dim Compval As Boolean
         Tempstr2 = 0
         Tempstr3 = 0
-        Dim OrgHead1, OrgHead4 As String
+        Dim OrgHead1, HeadText As String
         Dim tempstr4 As String
         OrgHead1 = RptTitle
-        OrgHead4 = ColHeadings
+        HeadText = ColHeadings
         'Compval to compare previous value
         ReDim ColumnContent(Ncols - 1)
         ReDim ColumnAlign(Ncols - 1)
@@ -728,7 +728,7 @@ Public Class RepMod
                 Next tabcnt1 'Grand Total Variable Initialise
             Next type
 
-            PrintdetailContent80Col(ColumnContent, OrgHead1, OrgHead4)
+            PrintdetailContent80Col(ColumnContent, OrgHead1, HeadText)
             temp_rs.MoveNext()
 
         Next i
