@@ -321,7 +321,7 @@ Public Class frmAuthorize
         End Try
     End Sub
 
-    Private Sub grdAuthorize_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdAuthorize.KeyUp
+    Private Sub grdAuthorize_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdAuthorize.KeyUp
         ' Arrow keys reload the editor fields the same way a click does.
         If e.KeyValue = Keys.Down Then
             LoadinTextBoxes()
