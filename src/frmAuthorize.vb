@@ -90,9 +90,9 @@ Public Class frmAuthorize
     End Sub
 
     Private Sub frmAuthorize_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' 27 is the Escape key code. KeyPreview on the form lets this run even when a child
+        ' KeyPreview on the form lets this run even when a child
         ' control has focus.
-        If e.KeyValue = 27 Then
+        If e.KeyValue = Keys.Escape Then
             Me.Close()
         End If
     End Sub
@@ -115,7 +115,7 @@ Public Class frmAuthorize
 
     Private Sub HeaderAppearances()
         With Me.grdAuthorize.DisplayLayout.Override
-            .HeaderAppearance.FontData.Bold = 1
+            .HeaderAppearance.FontData.Bold = DefaultableBoolean.True
             .HeaderAppearance.ForeColor = Color.Black
             .HeaderAppearance.TextHAlign = Infragistics.Win.HAlign.Center
             .HeaderAppearance.TextVAlign = Infragistics.Win.VAlign.Middle

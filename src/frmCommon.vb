@@ -613,8 +613,8 @@ Public Class frmCommon
         End Try
     End Sub
     Private Sub frmCommon_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' 27 is the Escape key. KeyPreview on the form lets it see the key before the grid does.
-        If e.KeyValue = 27 Then Me.Close()
+        ' KeyPreview on the form lets it see the key before the grid does.
+        If e.KeyValue = Keys.Escape Then Me.Close()
     End Sub
     Private Sub frmCommon_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ShowColumnChooserScreen()
@@ -638,14 +638,13 @@ Public Class frmCommon
                     e.Handled = True
                     grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode, False, False)
                 End If
-            ' 38 is the Up arrow key. It uses the same commit-and-move sequence as Enter.
-            Case 38
+            ' Up uses the same commit-and-move sequence as Enter.
+            Case Keys.Up
                 grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode, False, False)
                 grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.AboveRow, False, False)
                 e.Handled = True
                 grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode, False, False)
-            ' 40 is the Down arrow key.
-            Case 40
+            Case Keys.Down
                 grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode, False, False)
                 grdRemove.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.BelowRow, False, False)
                 e.Handled = True
