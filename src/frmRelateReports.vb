@@ -146,20 +146,17 @@ Public Class frmRelateReports
         ' (Escape) or one with no codes before "!#%&" (nothing ticked) means nothing was chosen.
         frmLOV.ShowLOV("Select mrb_name 'Report Name',mrb_id Code from med_report_base where mrb_id not in (Select mrr_related_reportid from Med_Related_Reports Where mrr_report_id = " & m_rptId & ") Order by 1", "Relate Reports", "N")
         If frmLOV.LovFilter = "" Or frmLOV.LovFilter = "!#%&" Then Exit Sub
-        Dim strLovFilter As String
-        strLovFilter = frmLOV.LovFilter
         Dim arrLovFIlter() As String
         ' The chosen codes are the part before the first "!#%&", separated by commas. For example,
         ' "12,40" gives two codes.
-        arrLovFIlter = Split(strLovFilter, "!#%&")
-        strLovFilter = arrLovFIlter(0)
+        arrLovFIlter = Split(frmLOV.LovFilter, "!#%&")
         Dim arrCodes() As String
         arrCodes = Split(arrLovFIlter(0), ",")
         For i As Integer = 0 To UBound(arrCodes)
             ' Each link is stored in both directions so that it shows from either report. A failed
             ' insert is reported and the loop continues.
-            InsertRelation(m_rptId, CStr(arrCodes(i)))
-            InsertRelation(CStr(arrCodes(i)), m_rptId)
+            InsertRelation(m_rptId, arrCodes(i))
+            InsertRelation(arrCodes(i), m_rptId)
         Next
         LoadRelateReports()
     End Sub
