@@ -51,8 +51,6 @@ Public Class frmDBConnections
         End If
     End Sub
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Dim args() As String
-        args = Environment.GetCommandLineArgs()
         Me.Close()
     End Sub
 

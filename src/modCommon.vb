@@ -72,8 +72,6 @@ ErrorHandler:
         sqlCmd.Connection = SqlConTemp
         sqlCmd.CommandType = CommandType.Text
         Dim sqlRs As SqlDataReader
-        Dim sTempStr(3) As String
-        sTempStr(1) = sTblName
         sqlCmd.CommandText = "Select * from sysobjects a, syscolumns b where a.id = b.id and a.name = @TblName and b.name = @ColumnName"
         ' If() sends Nothing as an empty string so each parameter always carries a value.
         sqlCmd.Parameters.AddWithValue("@TblName", If(sTblName, ""))
@@ -101,14 +99,11 @@ ErrorHandler:
 
         Dim ActNo As Long
         Dim ActMsg As String
-        Dim EvePrc As String
         Dim ShowMsg As String
-        Dim EventNmLocal As String
 
         ' Err is read before On Error Resume Next, which clears it.
         ActNo = Err.Number
         ActMsg = Err.Description
-        EventNmLocal = EventNm
         On Error Resume Next
 
         ' Appends to logchk.txt next to the executable; with Resume Next a failed write still lets
@@ -122,7 +117,7 @@ ErrorHandler:
         Print(1, "ErrNo : " & ActNo)
         Print(1, "ErrMessage : " & ActMsg)
         If Not IsNothing(fnm) Then
-            Print(1, "ErrForm : " & fnm & "           ErrEvent : " & EventNmLocal)
+            Print(1, "ErrForm : " & fnm & "           ErrEvent : " & EventNm)
         End If
         FileClose(1)
 
@@ -215,7 +210,6 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         Dim I As Integer
-        Dim Temp As String
         Dim Char1 As String
 
         Char1 = "-"
