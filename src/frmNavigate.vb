@@ -23,11 +23,11 @@ Public Class FrmNavigate
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim strParam As String = TextBox1.Text + Chr(13)
         Dim myTarget As Integer
-        Dim lth As Integer
-        lth = FindWindow(vbNullString, "Report Navigation")
+        Dim hWndNavigation As Integer
+        hWndNavigation = FindWindow(vbNullString, "Report Navigation")
         ' The text goes to this first child control rather than to the top-level window itself.
-        myTarget = FindWindowEx(lth, 0, vbNullString, vbNullString)
-        If lth = 0 Or myTarget = 0 Then
+        myTarget = FindWindowEx(hWndNavigation, 0, vbNullString, vbNullString)
+        If hWndNavigation = 0 Or myTarget = 0 Then
             Exit Sub
         Else
             SendMessage(myTarget, 12, CInt(Me.Handle), strParam)
