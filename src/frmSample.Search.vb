@@ -391,7 +391,7 @@ Partial Public Class frmSample
     End Sub
     Private Sub cmbCustom_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbCustom.KeyDown
         ' Enter moves the focus in order: custom range, From, To, then Apply.
-        If e.KeyCode = 13 Then FromDTPicker.Focus()
+        If e.KeyCode = Keys.Enter Then FromDTPicker.Focus()
     End Sub
     Private Sub cmbCustom_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCustom.SelectedIndexChanged
         FromDTPicker.Format = DateTimePickerFormat.Custom
@@ -472,10 +472,10 @@ Partial Public Class frmSample
         End Select
     End Sub
     Private Sub FromDTPicker_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FromDTPicker.KeyDown
-        If e.KeyCode = 13 Then ToDTPicker.Focus()
+        If e.KeyCode = Keys.Enter Then ToDTPicker.Focus()
     End Sub
     Private Sub ToDTPicker_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToDTPicker.KeyDown
-        If e.KeyCode = 13 Then btnApply.Focus()
+        If e.KeyCode = Keys.Enter Then btnApply.Focus()
     End Sub
     ''' <summary>
     ''' Both radio handlers set grpDate visibility, keeping it in step with whichever button is
