@@ -60,7 +60,7 @@ Partial Public Class frmSample
                     fndCnt = 0
                     u = Split(Reportfield, "] ,")
                     For z = 0 To UBound(u)
-                        frstTblTitle = CStr(Trim(Mid(u(z), InStr(u(z), ",") + 1, InStr(UCase(u(z)), " [") - 1)))
+                        frstTblTitle = Trim(Mid(u(z), InStr(u(z), ",") + 1, InStr(UCase(u(z)), " [") - 1))
                         'counting the no. of field from left to the desired firld field for issplit.in a client repote quary
                         If InStr(Temp, """&") Then
                             ps = Split(Temp, "#")
@@ -179,20 +179,20 @@ Partial Public Class frmSample
                                 For z = 0 To UBound(u)
                                     ' This takes the title from the start of each entry, whereas
                                     ' the earlier loop took it from after the first comma.
-                                    frstTblTitle = CStr(Trim(Mid(u(z), 1, InStr(UCase(u(z)), " [") - 1)))
+                                    frstTblTitle = Trim(Mid(u(z), 1, InStr(UCase(u(z)), " [") - 1))
                                     ' A placeholder ends at "','" when the section lists several
                                     ' quoted values, otherwise at "')".
                                     If InStr(UCase(ps(0)), "','") Then
                                         If InStr(v(i), "','") = 0 Then
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2))
                                         Else
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "','") - InStr(v(i), "$") - 3)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "','") - InStr(v(i), "$") - 3))
                                         End If
                                     Else
                                         If InStr(v(i), "')") = 0 Then
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2))
                                         Else
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "')") - InStr(v(i), "$") - 3)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "')") - InStr(v(i), "$") - 3))
                                         End If
                                     End If
                                     If UCase(frstTblTitle) = UCase(repTitle) Then

@@ -272,7 +272,7 @@ Partial Public Class frmSample
                 strFilterCriteria = ""
                 Dim enumeratorColumn As Infragistics.Win.UltraWinGrid.ColumnEnumerator = e.Layout.Bands(0).Columns.GetEnumerator
                 While enumeratorColumn.MoveNext
-                    objCol = CType(enumeratorColumn.Current, Infragistics.Win.UltraWinGrid.UltraGridColumn)
+                    objCol = enumeratorColumn.Current
                     With objCol
                         ' Percentage-share columns added further down have keys ending in "_Cont
                         ' %" and no definition row, so they skip all per-column setup. In VB Like,
