@@ -573,7 +573,6 @@ Partial Public Class frmSample
     Private Function GetReportFilters() As String
 
         Dim FilterStr As String = ""
-        Dim Fltr As String = ""
 
         If rbtnApply.Checked Then
             If CheckDateValues() Then
@@ -598,8 +597,7 @@ Partial Public Class frmSample
             End If
         Next
 
-        Fltr = FilterQry
-        Return Fltr
+        Return FilterQry
     End Function
 
     Private Function CheckDateValues() As Boolean
