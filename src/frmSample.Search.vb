@@ -171,7 +171,7 @@ Partial Public Class frmSample
             Else
                 ' This slides a window of the search text's length across the cell. For example,
                 ' "AB" in "XABY": i runs 0 to 2, compares "XA" and then "AB", and returns True.
-                For i As Integer = 0 To cellValue.Length - userString.Length - 0
+                For i As Integer = 0 To cellValue.Length - userString.Length
                     If userString = cellValue.Substring(i, userString.Length) Then
                         Return True
                     End If
