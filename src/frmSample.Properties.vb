@@ -508,7 +508,7 @@ Partial Public Class frmSample
     'Loads filters for the report.
     'This has to be done only for inward reports.
     Public Sub LoadFilters(Optional ByVal mReportID As Long = 0)
-        Dim da As DataTable
+        Dim dt As DataTable
         Try
 
             If mReportID = 0 Then mReportID = ReportID
@@ -529,21 +529,21 @@ Partial Public Class frmSample
                                                 "and isnull(mrf_KeyField,'') <>'' and isnull(mrf_load_currentlov,1) = 1 ", cn)
 
                 Cmd.CommandType = CommandType.Text
-                da = New DataTable()
-                da.Load(Cmd.ExecuteReader())
-                If da.Rows.Count = 0 Then
+                dt = New DataTable()
+                dt.Load(Cmd.ExecuteReader())
+                If dt.Rows.Count = 0 Then
                     LookIn = False
                     grdFilter.DataSource = Nothing
                     Exit Sub
                 End If
                 With grdFilter
-                    .DataSource = da
-                    da.Columns("SelectedTexts").ReadOnly = False
-                    da.Columns("SelectedTexts").DataType = GetType(String)
-                    da.Columns("SelectedTexts").MaxLength = 8000
-                    da.Columns("SelectedIds").ReadOnly = False
-                    da.Columns("SelectedIds").DataType = GetType(String)
-                    da.Columns("SelectedIds").MaxLength = 8000
+                    .DataSource = dt
+                    dt.Columns("SelectedTexts").ReadOnly = False
+                    dt.Columns("SelectedTexts").DataType = GetType(String)
+                    dt.Columns("SelectedTexts").MaxLength = 8000
+                    dt.Columns("SelectedIds").ReadOnly = False
+                    dt.Columns("SelectedIds").DataType = GetType(String)
+                    dt.Columns("SelectedIds").MaxLength = 8000
 
                     .ActiveRow = .GetRow(0)
                     .ActiveCell = grdFilter.Rows(0).Cells("SelectedTexts")
@@ -552,7 +552,7 @@ Partial Public Class frmSample
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            da = Nothing
+            dt = Nothing
         End Try
     End Sub
 
@@ -601,14 +601,14 @@ Partial Public Class frmSample
     End Function
 
     Private Function CheckDateValues() As Boolean
-        Dim RetStr As Boolean = False
+        Dim RetVal As Boolean = False
 
         If Not grpDate.Visible Then Exit Function
         If FromDTPicker.Value > ToDTPicker.Value Then
-            RetStr = True
-            Return RetStr
+            RetVal = True
+            Return RetVal
         End If
-        Return RetStr
+        Return RetVal
     End Function
 
     Private Sub frmSample_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
