@@ -508,11 +508,11 @@ Partial Public Class frmSample
                 Dim itms(Cols.Count - 1) As Object
                 RunInitializeLayout = False
 
-                Dim oledb As New DataTable
+                Dim dt As New DataTable
                 ' DataTable.Load reads the reader to its end, and the grid binds to the filled
                 ' table. On any error the message is shown and the grid keeps its previous source.
-                oledb.Load(Reader)
-                grdReport.DataSource = oledb
+                dt.Load(Reader)
+                grdReport.DataSource = dt
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
