@@ -20,7 +20,7 @@ Partial Public Class frmSample
 
         Dim VrblName() As String
         Dim VrblValue() As String
-        Dim spitFnd As Boolean
+        Dim fldFound As Boolean
         Dim objGrid As Object
         Dim n As Integer
         Dim i As Integer
@@ -32,7 +32,7 @@ Partial Public Class frmSample
         Dim curRow As Object
         Dim Temp1 As String
         Dim frstTblTitle As String
-        Dim title As String
+        Dim fldType As String
         Dim repTitle As String
         Dim r() As String
         Dim Temp As String = ""
@@ -157,7 +157,7 @@ Partial Public Class frmSample
                     ReDim VrblName(UBound(v) - 2)
                     ReDim VrblValue(UBound(v) - 2)
                     For i = 0 To UBound(v)
-                        spitFnd = False
+                        fldFound = False
 
                         If i = 0 Then
                             RptID = Trim(Mid(v(i), InStr(v(i), "=") + 1))
@@ -197,23 +197,23 @@ Partial Public Class frmSample
                                     End If
                                     If UCase(frstTblTitle) = UCase(repTitle) Then
                                         row = z + 1
-                                        spitFnd = True
+                                        fldFound = True
                                         Exit For
                                     End If
                                 Next z
 
-                                If spitFnd = True Then
-                                    title = DataType
+                                If fldFound = True Then
+                                    fldType = DataType
                                     ' The value comes from the active row's column whose header
                                     ' Tag matches. The column's data type decides date handling.
                                     For Each iCol In grdReport.DisplayLayout.Bands(0).Columns
                                         If UCase(iCol.Header.Tag) = UCase(frstTblTitle) Then
                                             FieldValue = grdReport.ActiveRow.Cells(iCol.Key).Text
-                                            title = iCol.DataType.ToString
+                                            fldType = iCol.DataType.ToString
                                             Exit For
                                         End If
                                     Next
-                                    If title = "System.DateTime" Then
+                                    If fldType = "System.DateTime" Then
                                         If InStr(UCase(con.ConnectionString), "SQL") Then
                                             ' SQL connections take FieldValue as dd?mm?yyyy: day
                                             ' from chars 1-2, month from chars 4-5, year from the
