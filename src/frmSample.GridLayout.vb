@@ -55,7 +55,7 @@ Partial Public Class frmSample
         ' Every error in this routine is ignored, and execution continues with the next statement.
         On Error Resume Next
         Dim col As DataColumn
-        Dim myVar As Long
+        Dim iPageRow As Long
         Dim NR As DataRow
         Dim rs As New ADODB.Recordset
         Dim iCount As Integer
@@ -82,10 +82,10 @@ Partial Public Class frmSample
         m_myStartingIndex += m_myPageSize
         rs.PageSize = m_myPageSize
         rs.AbsolutePosition = m_myStartingIndex
-        myVar = 1
+        iPageRow = 1
         Application.DoEvents()
         ' This reads one page of rows, or fewer when EOF comes first.
-        Do Until rs.EOF Or myVar > m_myPageSize
+        Do Until rs.EOF Or iPageRow > m_myPageSize
             NR = dtTable.Rows.Add()
             For iCount = 0 To rs.Fields.Count - 1
                 ' Values are copied by ordinal, so the recordset's field order must match
@@ -93,7 +93,7 @@ Partial Public Class frmSample
                 NR.Item(iCount) = rs.Fields.Item(iCount).Value
             Next
             rs.MoveNext()
-            myVar = myVar + 1
+            iPageRow = iPageRow + 1
         Loop
 
         grdReport.DataBind()
