@@ -20,7 +20,7 @@ Partial Public Class frmSample
 
         Dim VrblName() As String
         Dim VrblValue() As String
-        Dim spitFnd As Boolean
+        Dim fldFound As Boolean
         Dim objGrid As Object
         Dim n As Integer
         Dim i As Integer
@@ -32,7 +32,7 @@ Partial Public Class frmSample
         Dim curRow As Object
         Dim Temp1 As String
         Dim frstTblTitle As String
-        Dim title As String
+        Dim fldType As String
         Dim repTitle As String
         Dim r() As String
         Dim Temp As String = ""
@@ -60,7 +60,7 @@ Partial Public Class frmSample
                     fndCnt = 0
                     u = Split(Reportfield, "] ,")
                     For z = 0 To UBound(u)
-                        frstTblTitle = CStr(Trim(Mid(u(z), InStr(u(z), ",") + 1, InStr(UCase(u(z)), " [") - 1)))
+                        frstTblTitle = Trim(Mid(u(z), InStr(u(z), ",") + 1, InStr(UCase(u(z)), " [") - 1))
                         'counting the no. of field from left to the desired firld field for issplit.in a client repote quary
                         If InStr(Temp, """&") Then
                             ps = Split(Temp, "#")
@@ -157,7 +157,7 @@ Partial Public Class frmSample
                     ReDim VrblName(UBound(v) - 2)
                     ReDim VrblValue(UBound(v) - 2)
                     For i = 0 To UBound(v)
-                        spitFnd = False
+                        fldFound = False
 
                         If i = 0 Then
                             RptID = Trim(Mid(v(i), InStr(v(i), "=") + 1))
@@ -179,41 +179,41 @@ Partial Public Class frmSample
                                 For z = 0 To UBound(u)
                                     ' This takes the title from the start of each entry, whereas
                                     ' the earlier loop took it from after the first comma.
-                                    frstTblTitle = CStr(Trim(Mid(u(z), 1, InStr(UCase(u(z)), " [") - 1)))
+                                    frstTblTitle = Trim(Mid(u(z), 1, InStr(UCase(u(z)), " [") - 1))
                                     ' A placeholder ends at "','" when the section lists several
                                     ' quoted values, otherwise at "')".
                                     If InStr(UCase(ps(0)), "','") Then
                                         If InStr(v(i), "','") = 0 Then
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2))
                                         Else
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "','") - InStr(v(i), "$") - 3)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "','") - InStr(v(i), "$") - 3))
                                         End If
                                     Else
                                         If InStr(v(i), "')") = 0 Then
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, Len(v(i)) - InStr(v(i), "$") - 2))
                                         Else
-                                            repTitle = CStr(Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "')") - InStr(v(i), "$") - 3)))
+                                            repTitle = Trim(Mid(v(i), InStr(v(i), "$") + 2, InStr(v(i), "')") - InStr(v(i), "$") - 3))
                                         End If
                                     End If
                                     If UCase(frstTblTitle) = UCase(repTitle) Then
                                         row = z + 1
-                                        spitFnd = True
+                                        fldFound = True
                                         Exit For
                                     End If
                                 Next z
 
-                                If spitFnd = True Then
-                                    title = DataType
+                                If fldFound = True Then
+                                    fldType = DataType
                                     ' The value comes from the active row's column whose header
                                     ' Tag matches. The column's data type decides date handling.
                                     For Each iCol In grdReport.DisplayLayout.Bands(0).Columns
                                         If UCase(iCol.Header.Tag) = UCase(frstTblTitle) Then
                                             FieldValue = grdReport.ActiveRow.Cells(iCol.Key).Text
-                                            title = iCol.DataType.ToString
+                                            fldType = iCol.DataType.ToString
                                             Exit For
                                         End If
                                     Next
-                                    If title = "System.DateTime" Then
+                                    If fldType = "System.DateTime" Then
                                         If InStr(UCase(con.ConnectionString), "SQL") Then
                                             ' SQL connections take FieldValue as dd?mm?yyyy: day
                                             ' from chars 1-2, month from chars 4-5, year from the

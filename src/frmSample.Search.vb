@@ -171,7 +171,7 @@ Partial Public Class frmSample
             Else
                 ' This slides a window of the search text's length across the cell. For example,
                 ' "AB" in "XABY": i runs 0 to 2, compares "XA" and then "AB", and returns True.
-                For i As Integer = 0 To cellValue.Length - userString.Length - 0
+                For i As Integer = 0 To cellValue.Length - userString.Length
                     If userString = cellValue.Substring(i, userString.Length) Then
                         Return True
                     End If
@@ -391,7 +391,7 @@ Partial Public Class frmSample
     End Sub
     Private Sub cmbCustom_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbCustom.KeyDown
         ' Enter moves the focus in order: custom range, From, To, then Apply.
-        If e.KeyCode = 13 Then FromDTPicker.Focus()
+        If e.KeyCode = Keys.Enter Then FromDTPicker.Focus()
     End Sub
     Private Sub cmbCustom_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCustom.SelectedIndexChanged
         FromDTPicker.Format = DateTimePickerFormat.Custom
@@ -472,10 +472,10 @@ Partial Public Class frmSample
         End Select
     End Sub
     Private Sub FromDTPicker_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FromDTPicker.KeyDown
-        If e.KeyCode = 13 Then ToDTPicker.Focus()
+        If e.KeyCode = Keys.Enter Then ToDTPicker.Focus()
     End Sub
     Private Sub ToDTPicker_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToDTPicker.KeyDown
-        If e.KeyCode = 13 Then btnApply.Focus()
+        If e.KeyCode = Keys.Enter Then btnApply.Focus()
     End Sub
     ''' <summary>
     ''' Both radio handlers set grpDate visibility, keeping it in step with whichever button is
@@ -508,11 +508,11 @@ Partial Public Class frmSample
                 Dim itms(Cols.Count - 1) As Object
                 RunInitializeLayout = False
 
-                Dim oledb As New DataTable
+                Dim dt As New DataTable
                 ' DataTable.Load reads the reader to its end, and the grid binds to the filled
                 ' table. On any error the message is shown and the grid keeps its previous source.
-                oledb.Load(Reader)
-                grdReport.DataSource = oledb
+                dt.Load(Reader)
+                grdReport.DataSource = dt
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
