@@ -195,7 +195,7 @@ CREATE TABLE med_report_footer (
 )
 GO
 
--- Columns of a report's category view (frmSample.11); a report with rows here is built from that view.
+-- Columns of a report's category view (frmSample.CategoryView.vb); a report with rows here is built from that view.
 CREATE TABLE Med_Report_Field_View (
     MRFV_Report_Id int NOT NULL,
     MRFV_Orderby int NULL,

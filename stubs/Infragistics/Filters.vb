@@ -1,7 +1,7 @@
 ' Plain stand-in for the Infragistics WinForms controls (a commercial suite that can't be had),
 ' written from the program's calls: column filters and the custom row filter dialog.
 '
-' Filter operators are the integers the program stores (frmSample.7.vb GetFieldFilterData):
+' Filter operators are the integers the program stores (frmSample.FieldFilterData.vb GetFieldFilterData):
 ' 0 equals, 1 not equals, 2 less than, 3 less or equal, 4 greater than, 5 greater or equal,
 ' 6 like ("*" and "?" wildcards), 7 equals after trimming (or the value of the column the text
 ' names), 8 not like, 10 starts with, 11 does not start with, 12 ends with, 13 does not end with,
