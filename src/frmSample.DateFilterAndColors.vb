@@ -161,11 +161,10 @@ Err_Renamed:
         ' ReportViewRs as an unopened recordset.
         ReportViewRs = Nothing
         ReportViewRs = New ADODB.Recordset
-        Dim cMenuCursorLiboption As Object = ADODB.CommandTypeEnum.adCmdText, cMenuCursorType As Object = ADODB.CursorTypeEnum.adOpenDynamic, cMenuCursorLib As Object = ADODB.CursorLocationEnum.adUseClient
-        ReportViewRs.CursorLocation = cMenuCursorLib
-        ReportViewRs.CursorLocation = cMenuCursorLib
+        ReportViewRs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+        ReportViewRs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         ' There is no local error handling, so an Open failure reaches the caller.
-        ReportViewRs.Open(ReportSql, Con, cMenuCursorType, ADODB.LockTypeEnum.adLockOptimistic, cMenuCursorLiboption)
+        ReportViewRs.Open(ReportSql, Con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
         ' This moves to the first record and fails if the query returns no rows.
         ReportViewRs.AbsolutePosition = 1
 
