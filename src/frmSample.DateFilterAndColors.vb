@@ -139,7 +139,7 @@ L0:
     End Function
 
     Private Sub DisableTools()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' For Rpos7 the stored SQL is kept and only marked for regeneration. Otherwise the SQL,
         ' filter and having text are cleared.
@@ -151,7 +151,7 @@ L0:
             ReportHavingDtl = ""
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ErrorHandler("OCX", "DisableTools")
     End Sub
 
@@ -247,10 +247,10 @@ Err_Renamed:
     End Sub
 
     Public Sub ReportColour(ByVal PassReportId As Long, ByVal rsTemp As ADODB.Recordset)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ErrorHandler("OCX", "ReportColour")
         Resume
     End Sub
