@@ -517,13 +517,13 @@ Partial Public Class frmSample
     Private Sub CustomFilterToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CustomFilterToolStripMenuItem.Click
 
         Dim dialog As New Infragistics.Win.UltraWinGrid.CustomRowFiltersDialog(Me.grdReport)
-        Dim cFilterID As Infragistics.Win.UltraWinGrid.UltraGridColumn
+        Dim filterColumn As Infragistics.Win.UltraWinGrid.UltraGridColumn
         Dim filter As Infragistics.Win.UltraWinGrid.ColumnFilter
 
 
         ' The dialog always opens on the first column of band 0, which must exist.
-        cFilterID = grdReport.DisplayLayout.Bands(0).Columns(0)
-        filter = grdReport.Rows.ColumnFilters(cFilterID)
+        filterColumn = grdReport.DisplayLayout.Bands(0).Columns(0)
+        filter = grdReport.Rows.ColumnFilters(filterColumn)
 
         dialog.ShowDialog(filter, Me.grdReport.Rows)
 
@@ -575,11 +575,11 @@ Partial Public Class frmSample
     ''' form and the report id.
     ''' </summary>
     Private Sub ShowCommonForm(ByVal sColChooserNo As frmCommon.PropertyType)
-        Dim frmPrict As New frmCommon
-        frmPrict.MyColChooserScreen = sColChooserNo
-        frmPrict.MyParent = Me
-        frmPrict.Com_ReportId = ReportID
-        frmPrict.Show()
+        Dim tfrmCommon As New frmCommon
+        tfrmCommon.MyColChooserScreen = sColChooserNo
+        tfrmCommon.MyParent = Me
+        tfrmCommon.Com_ReportId = ReportID
+        tfrmCommon.Show()
 
     End Sub
 
