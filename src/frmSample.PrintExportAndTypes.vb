@@ -80,8 +80,8 @@ Partial Public Class frmSample
             ' For example, in February Yr is last year, giving 1 April of last year to 31 March of
             ' this year, both formatted with RtDtFormt.
             If FromDate = "" And ToDate = "" Then
-                FromDate = CStr(Format(CDate("01/Apr/" & Yr), RtDtFormt))
-                ToDate = CStr(Format(CDate("31/Mar/" & Yr + 1), RtDtFormt))
+                FromDate = Format(CDate("01/Apr/" & Yr), RtDtFormt)
+                ToDate = Format(CDate("31/Mar/" & Yr + 1), RtDtFormt)
             End If
         End If
         Exit Sub
@@ -137,15 +137,15 @@ Errorhandler:
                 .ActiveRow = iRow
                 SWriter.WriteLine("")
                 For Each iCol In .DisplayLayout.Bands(0).Columns
-                    If CStr(.ActiveRow.Cells(iCol).Text).Length > LentoDis Then
-                        For i As Integer = 1 To CStr(.ActiveRow.Cells(iCol).Text).Length
+                    If .ActiveRow.Cells(iCol).Text.Length > LentoDis Then
+                        For i As Integer = 1 To .ActiveRow.Cells(iCol).Text.Length
                         Next
                         ' Text longer than 30 characters is cut to 30; shorter text is padded to
                         ' 30.
-                        SWriter.Write(Paddings(Microsoft.VisualBasic.Left(CStr(.ActiveRow.Cells(iCol).Text), LentoDis), LentoDis))
-                        sVal = Microsoft.VisualBasic.Mid(CStr(.ActiveRow.Cells(iCol).Text), LentoDis + 1)
+                        SWriter.Write(Paddings(Microsoft.VisualBasic.Left(.ActiveRow.Cells(iCol).Text, LentoDis), LentoDis))
+                        sVal = Microsoft.VisualBasic.Mid(.ActiveRow.Cells(iCol).Text, LentoDis + 1)
                     Else
-                        SWriter.Write(Paddings(CStr(.ActiveRow.Cells(iCol).Text), LentoDis))
+                        SWriter.Write(Paddings(.ActiveRow.Cells(iCol).Text, LentoDis))
                     End If
                     SWriter.Write("   ")
                 Next
