@@ -157,8 +157,7 @@ Errorhandler:
     Private Function Paddings(ByVal StrValues As String, ByVal NoOfCharacters As Integer, Optional ByVal Alignment As String = "L") As String
         ' Pads with spaces, then cuts to the width. For example, "abc" at width 5 gives "abc  ".
         ' The text must not be longer than the width, because StrDup rejects a negative count.
-        Dim result As String = Microsoft.VisualBasic.Left(StrValues & StrDup(NoOfCharacters - StrValues.Length, " "), NoOfCharacters)
-        Return result
+        Return Microsoft.VisualBasic.Left(StrValues & StrDup(NoOfCharacters - StrValues.Length, " "), NoOfCharacters)
     End Function
 
     Private Function ColumnWidth(ByVal iColIndex As Integer) As Long
