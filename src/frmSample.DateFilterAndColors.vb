@@ -139,7 +139,7 @@ L0:
     End Function
 
     Private Sub DisableTools()
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         ' For Rpos7 the stored SQL is kept and only marked for regeneration. Otherwise the SQL,
         ' filter and having text are cleared.
@@ -151,7 +151,7 @@ L0:
             ReportHavingDtl = ""
         End If
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ErrorHandler("OCX", "DisableTools")
     End Sub
 
@@ -161,11 +161,10 @@ Err_Renamed:
         ' ReportViewRs as an unopened recordset.
         ReportViewRs = Nothing
         ReportViewRs = New ADODB.Recordset
-        Dim cMenuCursorLiboption As Object = ADODB.CommandTypeEnum.adCmdText, cMenuCursorType As Object = ADODB.CursorTypeEnum.adOpenDynamic, cMenuCursorLib As Object = ADODB.CursorLocationEnum.adUseClient
-        ReportViewRs.CursorLocation = cMenuCursorLib
-        ReportViewRs.CursorLocation = cMenuCursorLib
+        ReportViewRs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+        ReportViewRs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         ' There is no local error handling, so an Open failure reaches the caller.
-        ReportViewRs.Open(ReportSql, Con, cMenuCursorType, ADODB.LockTypeEnum.adLockOptimistic, cMenuCursorLiboption)
+        ReportViewRs.Open(ReportSql, Con, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
         ' This moves to the first record and fails if the query returns no rows.
         ReportViewRs.AbsolutePosition = 1
 
@@ -248,10 +247,10 @@ Err_Renamed:
     End Sub
 
     Public Sub ReportColour(ByVal PassReportId As Long, ByVal rsTemp As ADODB.Recordset)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Exit Sub
-Err_Renamed:
+ErrHandler:
         ErrorHandler("OCX", "ReportColour")
         Resume
     End Sub
